@@ -317,8 +317,6 @@ Partial Public Class CMainForm
 
     End Sub
 
-    Private Property _vehicleState() As CVehicleState
-    Private Property _mascon() As CMascon
 
 
 #End Region

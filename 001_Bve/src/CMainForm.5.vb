@@ -5,8 +5,6 @@ Imports DxVBLib
 
 Partial Public Class CMainForm
     Inherits CD3dForm
-    Private Const GRAVITY As Single = 9.80665
-    Private Const CURRENTMAX As Single = 500
 
     '---Original settings-----------------------------
 

@@ -10,7 +10,6 @@ Partial Public Class CMainForm
 
 #Region "再生・時間"
 
-	Private Const GRAVITY As Single = 9.80665 '重力加速度[m/s/s]
 
 #Region "笛関連"
 

@@ -219,7 +219,7 @@ Public Class CPanel
                 turn = True
             Else
                 Statement = Parse.Parse.InStatment(Statement)
-                If Left(Statement, 1) = "[" Then
+                If Strings.Left(Statement, 1) = "[" Then
                     turn = True
                 End If
             End If
@@ -379,7 +379,7 @@ Public Class CPanel
             ' digit was found earlier than the current l.
             If i And (i < l) Then l = i
         Next
-        name = Left(statment, l - 1)
+        name = Strings.Left(statment, l - 1)
         index = CInt(Val(Mid(statment, l)))
     End Sub
     Private Sub setTransparents()
