@@ -93,6 +93,7 @@ Public Class CDisplayConfig
         Set(ByVal Value As Boolean)
             _changedL = (_show <> Value)
             _show = Value
+            save()
         End Set
     End Property
 
@@ -115,6 +116,7 @@ Public Class CDisplayConfig
         Set(ByVal Value As Boolean)
             _changedL = (_fullscreen <> Value)
             _fullscreen = Value
+            save()
         End Set
     End Property
 
@@ -139,6 +141,17 @@ Public Class CDisplayConfig
             _changedI = True
             _changedL = True
         End If
+        save()
+    End Sub
+
+    Private Sub save()
+        If _changedL = False OrElse StateInfo.OpenWritable = False Then Return
+        StateInfo.SetValue("Fillscreen", CInt(IIf(_fullscreen, 1, 0)))
+        StateInfo.SetValue("ShowDispConfig", CInt(IIf(_show, 1, 0)))
+        StateInfo.SetValue("Resolution", _sizeselect)
+        StateInfo.SetValue("ColorDepth", _colorselect)
+        StateInfo.Close()
+        _changedL = False
     End Sub
 
 End Class

@@ -4,6 +4,12 @@ Imports System.Windows.Forms
 
 Public Class CErrorForm
 
+    ' Passed where Add takes a line number; values of 0 or less print no "(n)".
+    Public Enum ErrorLevel
+        Warning = -1
+        Err_TrainError = -2
+    End Enum
+
     Public Sub New()
         InitializeComponent()
     End Sub

@@ -9,7 +9,7 @@ Partial Public Class CKeyAssign
     ''' <summary>
     ''' Returns the confirmed value from _config, never a pending edit.
     ''' </summary>
-    Public Default ReadOnly Property Key(ByVal keyIndex As EKeyIndex) As Integer
+    Public Default ReadOnly Property Item(ByVal keyIndex As EKeyIndex) As Integer
         Get
             Return _config(keyIndex)
         End Get
@@ -82,6 +82,7 @@ Partial Public Class CKeyAssign
             _configEdit.CopyTo(_config, 0)
             _changedL = True
         End If
+        SaveToReg()
 
     End Sub
 

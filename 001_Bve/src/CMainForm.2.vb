@@ -298,7 +298,7 @@ Partial Public Class CMainForm
         Return True
 
     End Function
-    Private Sub CMainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CMainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         setupMenuVisible()
 
         createDirectDraw()
@@ -340,7 +340,7 @@ Partial Public Class CMainForm
 
     End Sub
 
-    Private Sub CMainForm_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CMainForm_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         m_trainFrame.DeleteVisual(_mbBack)
 
         bgLogo.Dispose()

@@ -24,7 +24,7 @@ Partial Public Class CMainForm
     ''' nothing keeps running while it waits, and restore() restarts them if the user declines to
     ''' quit.
     ''' </summary>
-    Private Sub CMainForm_Closing(ByVal sender As Object, ByVal e As CancelEventArgs)
+    Private Sub CMainForm_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles MyBase.Closing
         If Not _docOpened Then Exit Sub
 
         suspendSound()

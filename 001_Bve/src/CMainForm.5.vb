@@ -587,7 +587,7 @@ vbsError:
                 _advice.Add(CAdvice.EAdvice.SignalPassed)
             End If
         Else
-            If _vehicleState.Velocity >= _section(_section.Current.Sign) + 2 Then
+            If _vehicleState.Velocity >= _section.SignalSpeed(_section.Current.Sign) + 2 Then
                 _advice.Add(CAdvice.EAdvice.SignalSpeedViolated)
             End If
         End If

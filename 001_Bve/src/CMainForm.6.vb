@@ -152,7 +152,7 @@ Partial Public Class CMainForm
 
 		disposeDoc(onlyVehicle)
 
-		docDirectory = Parse.Parse.LastSplitLeft(_reqestPath.ToLower, "\railway\") + "\"
+		docDirectory = Parse.Parse.LastSplitLeft(_reqestPath.Replace("/"c, "\"c), "\railway\") + "\"
 		If Not onlyVehicle Then
 			blockFrames(0) = New GroundBlocks(m_rm, fmBase)
 			blockFrames(0).Visible(0)
@@ -480,7 +480,7 @@ Partial Public Class CMainForm
 			Throw New Exception("Format is not supported")
 		End If
 
-		blockFrames(0).Add(0, mbStruct)
+		blockFrames(0).AddMeshBuilder(0, mbStruct)
 		m_rmViewport.Render(blockFrames(0)(0).Frame)
 		blockFrames(0)(0).Dispose()
 	End Sub

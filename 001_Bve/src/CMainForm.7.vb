@@ -321,7 +321,7 @@ Partial Public Class CMainForm
         i = iSignaler
         Do
             l = Signaler(i).Dst \ 25
-            If currentBlock <= l Then
+            If currentBlock >= l Then
                 If currentBlock = l Then
                     Dim fCrlFw As Single = CSng(Signaler(i).Dst - currentBlock * 25)
                     ' Signal objects are reused as a ring of 16 slots chosen by signal index.
@@ -356,7 +356,7 @@ Partial Public Class CMainForm
         i = iVlcLim
         Do
             Dim iDst As Integer = VlcLim(i).Dst \ 25
-            If currentBlock <= iDst Then
+            If currentBlock >= iDst Then
                 If (currentBlock = iDst) And VlcLim(i).Drc Then
                     Dim mb00 As Direct3DRMMeshBuilder3
                     If VlcLim(i).Vlc = 360 Then
@@ -557,6 +557,7 @@ Partial Public Class CMainForm
         End Select
 
         If Not createMeshBuilder() Then Exit Sub
+        If Not createDefaultMesh() Then Exit Sub
         _working = True
 
         OpenFileDialog1.InitialDirectory = System.Windows.Forms.Application.StartupPath & "\railway\route"

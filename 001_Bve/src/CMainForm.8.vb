@@ -99,7 +99,7 @@ Partial Public Class CMainForm
         Me.Close()
     End Sub
 
-    Private Sub CMainForm_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub CMainForm_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         ' Key presses are ignored until a train is open. F5 and Pause below are handled in both
         ' viewer and driving mode.
         If Not _docOpened Then Exit Sub
@@ -370,7 +370,7 @@ Partial Public Class CMainForm
         End With
     End Sub
 
-    Private Sub AxMSComm1_OnComm(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub AxMSComm1_OnComm(ByVal sender As Object, ByVal e As System.EventArgs) Handles AxMSComm1.OnComm
         '   Comm1イベントプロシージャ
         Const comEvReceive As Integer = 1008
 
@@ -482,7 +482,7 @@ Partial Public Class CMainForm
         _textPanel.Draw(True)
     End Sub
 
-    Private Sub CMainForm_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub CMainForm_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
         If mnuViewer.Checked Then
             viewerKeyUp(e)
         Else

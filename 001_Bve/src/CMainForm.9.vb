@@ -456,7 +456,7 @@ Partial Public Class CMainForm
     ''' position afterward. The same mouse distance turns less when the window is wider or Z is
     ''' larger.
     ''' </summary>
-    Private Sub CMainForm_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub CMainForm_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         If Not mnuViewer.Checked Or Not _viewer.Drag Then Exit Sub
 
         With _viewer
@@ -467,7 +467,7 @@ Partial Public Class CMainForm
         _clickPoint.Y = e.Y
     End Sub
 
-    Private Sub CMainForm_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub CMainForm_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
         If Not mnuViewer.Checked Then Exit Sub
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
         _viewer.Drag = True
@@ -475,13 +475,13 @@ Partial Public Class CMainForm
         _clickPoint.Y = e.Y
     End Sub
 
-    Private Sub CMainForm_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub CMainForm_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
         If Not mnuViewer.Checked Then Exit Sub
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
         _viewer.Drag = False
     End Sub
 
-    Private Sub CMainForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub CMainForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         If m_Fullscreen Then Exit Sub
         render()
     End Sub
@@ -576,7 +576,7 @@ Partial Public Class CMainForm
         _ats.SignalChanged(_section.Current.Sign)
     End Sub
 
-    Private Sub CMainForm_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub CMainForm_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragEnter
         ' Only file drops get the Copy effect. Other data keeps the default effect and is refused.
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             e.Effect = DragDropEffects.Copy
@@ -584,7 +584,7 @@ Partial Public Class CMainForm
         End If
     End Sub
 
-    Private Sub CMainForm_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub CMainForm_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragDrop
         Dim files() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
         suspendSound()
         m_Panel.StopAll()

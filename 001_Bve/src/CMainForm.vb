@@ -72,6 +72,69 @@ Partial Public Class CMainForm
 
 #Region "    コンストラクタとデストラクタ    "
     Private joySettings As Joystick
+
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+
+        _envi = New CEnvironment
+        _vehicleState = New CVehicleState
+        _mascon = New CMascon
+        _lineBreaker = New CLineBreaker(_mascon)
+        _section = New CSectionManage
+        _beacon = New BeaconCollection
+        _ats = New CAtsAgent
+        _ourTrack = New COurTrack(_vehicleState)
+        _trWarp = New CTrackWarp
+        _brightness = New BrightnessNode(_vehicleState)
+        _dyn = New CDynamics
+        _airSusL = New CAirSusSound
+        _airSusR = New CAirSusSound
+        _doorsL = New CDoors(_envi)
+        _doorsR = New CDoors(_envi)
+        _cabSounds = New CCabSounds
+        _cabSounds.Clear()
+        _passenger = New CPassenger
+        _conductor = New CConductor(_envi)
+        With _conductor
+            .CabSound = _cabSounds
+            .SetDoorSound(_doorsL, _doorsR)
+            .Passenger = _passenger
+            .VehicleState = _vehicleState
+        End With
+        _compressor = New CCompressor(_envi)
+        _compressor.CabSound = _cabSounds
+        m_Panel = New CPanel(_envi)
+        _viewer = New CViewer(_envi)
+        _viewer.SetVehicleState(_vehicleState)
+        _advice = New CAdvice(_envi)
+        _viewPoint = New ViewPoint
+        m_LogForm = New CErrorForm
+        _keyAssign = New CKeyAssign
+        joySettings = New Joystick
+        m_Option = New COption
+        m_Option.KeyAssign = _keyAssign
+        m_Option.JoystickSettings = joySettings
+        tsNotch = New TsNotchForm
+        frmAbout = New CAboutForm
+        variable = New VariableReplacer
+
+        Spec.Initialize()
+        Psgr.Initialize()
+        ReDim m_sig(15), m_sigOrigin(6), mbLimit(2), mbLimitNum(9), _mbBeacon(5), blockFrames(23)
+        ReDim poleMesh(3), roofMesh(1), centerRoofMesh(1), platformMesh(1), centerPlatformMesh(1), crackMesh(1)
+        For i As Integer = 0 To 3
+            ReDim poleMesh(i)(0)
+        Next
+        For i As Integer = 0 To 1
+            ReDim roofMesh(i)(0), centerRoofMesh(i)(0), platformMesh(i)(0), centerPlatformMesh(i)(0), crackMesh(i)(0)
+        Next
+        ReDim Velocity(1), Current(1), PrsBc(1), BcPos(1), PrsDrc(1), blnSlip(1), PreSlip(1), reAdhesionNr(1), iChMotor(1)
+        ReDim _atsGauge(254), _atsAlarm(254), _atsAlarmBf(254), NotchPwr(8), Vvvf(3, 799), _delayBrake(1)
+
+        _bveTempDir = System.IO.Path.Combine(System.IO.Path.GetTempPath(), APPTITLE & "_" & Process.GetCurrentProcess().Id) & System.IO.Path.DirectorySeparatorChar
+        System.IO.Directory.CreateDirectory(_bveTempDir)
+    End Sub
 #End Region
 
 #Region "    定数    "

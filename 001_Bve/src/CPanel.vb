@@ -458,7 +458,7 @@ Public Class CPanel
 
         ' The bitmap is opened only to read its pixel size and is disposed at once. Without a day
         ' image, m_size stays 1x1.
-        Dim b As Bitmap = CType(Image.FromFile(path), Bitmap)
+        Dim b As Bitmap = CType(Image.FromFile(System.IO.Path.GetFullPath(path)), Bitmap)
         m_size.X = b.Width
         m_size.Y = b.Height
         b.Dispose()

@@ -219,6 +219,21 @@ Public Class Joystick
             createDevice()
         End If
 
+        If StateInfo.OpenWritable() Then
+            StateInfo.SetValue("JoystickGuid", joystickGuid)
+            StateInfo.SetValue("HandleAxisType", handleType)
+            StateInfo.SetValue("ReverserAxisEnabled", -CInt(reverserEnable))
+            StateInfo.SetValue("PowerAxis", CInt(power.Axis))
+            StateInfo.SetValue("PowerAxisReverse", -CInt(power.Reverse))
+            StateInfo.SetValue("BrakeAxis", CInt(brake.Axis))
+            StateInfo.SetValue("BrakeAxisReverse", -CInt(brake.Reverse))
+            StateInfo.SetValue("OneAxis", CInt(oneHandle.Axis))
+            StateInfo.SetValue("OneAxisReverse", -CInt(oneHandle.Reverse))
+            StateInfo.SetValue("ReverserAxis", CInt(reverser.Axis))
+            StateInfo.SetValue("ReverserAxisReverse", -CInt(reverser.Reverse))
+            StateInfo.Close()
+        End If
+
         Me.Close()
 
     End Sub

@@ -211,7 +211,7 @@ Public Class CDigiGauge
 	Private m_needle As New Collection
 	Private m_coverPlane As D3DVECTOR
 
-	Public Sub SetRadius(ByVal Value As Integer)
+	Public Overrides Sub SetRadius(ByVal Value As Integer)
 		Me.m_Rad = Value / m_panel.Scale
 	End Sub
 
@@ -240,7 +240,7 @@ Public Class CDigiGauge
 		End Set
 	End Property
 
-	Public Property InitialAngle() As Single
+	Public Overrides Property InitialAngle() As Single
 		Get
 			Return m_zero
 		End Get
@@ -249,7 +249,7 @@ Public Class CDigiGauge
 		End Set
 	End Property
 
-	Public Property LastAngle() As Single
+	Public Overrides Property LastAngle() As Single
 		Get
 			Return Me.m_last
 		End Get
@@ -258,7 +258,7 @@ Public Class CDigiGauge
 		End Set
 	End Property
 
-	Public Property Max() As Single
+	Public Overrides Property Max() As Single
 		Get
 			Return m_max
 		End Get
@@ -267,7 +267,7 @@ Public Class CDigiGauge
 		End Set
 	End Property
 
-	Public Property Min() As Single
+	Public Overrides Property Min() As Single
 		Get
 			Return m_min
 		End Get
