@@ -19,6 +19,8 @@ Public Module ChildProcess
         info.RedirectStandardError = True
         info.EnvironmentVariables(CHILD_VARIABLE) = "1"
         info.EnvironmentVariables("MONO_IOMAP") = "all"
+        ' A home of its own keeps the child's settings (the registry) apart from the user's and other tests'.
+        info.EnvironmentVariables("HOME") = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "bvetest" & Guid.NewGuid().ToString("N"))).FullName
         Using p As Process = Process.Start(info)
             Dim output As Threading.Tasks.Task(Of String) = p.StandardOutput.ReadToEndAsync()
             Dim errors As Threading.Tasks.Task(Of String) = p.StandardError.ReadToEndAsync()

@@ -14,7 +14,7 @@ Public Class MainFormRunner
     End Function
 
     Public Shared Sub Start()
-        StateInfo.SetKeyName("evtarel", "bve-test")
+        StateInfo.SetKeyName("evtarel", "bve")
         SharedForm.DisplayConfig = New CDisplayConfig()
         SharedForm.DisplayConfig.Fullscreen = False
         CD3dForm.Dx7 = New DxVBLib.DirectX7Class
