@@ -367,13 +367,14 @@ Partial Public Class CMainForm
         sen.Arrival = -1
         sen.Departure = -1
         sen.Dst = S : sen.Pos = S : sen.PosBk = S : sen.PosFw = S
-        ReDim _sta(Terminal + 1)
+        ReDim _sta(Terminal + 2)
         _sta(0) = sen
         stations.CopyTo(_sta, 1)
         sen.Dst = E : sen.Pos = E : sen.PosBk = E : sen.PosFw = E
         sen.Principal = True
         sen.IsTerminal = True
         _sta(Terminal + 1) = sen
+        _sta(Terminal + 2) = sen
         _passenger.Station = _sta
         _vehicleState.Limit = last
         Dim endSection As New CSection(1)

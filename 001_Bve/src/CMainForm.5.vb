@@ -708,7 +708,7 @@ vbsError:
             zoomH = (.Compass + World) / (2 * System.Math.PI)
             zoomH = zoomH - Int(zoomH)
             With _mbBack
-                lngQuads = _backImage(iBack).x
+                lngQuads = _backImage(Back(iBack).lng).x
                 fogend = lngQuads * zoomH
                 .SetTextureCoordinates(3, fogend, 1)
                 .SetTextureCoordinates(0, fogend, 0)

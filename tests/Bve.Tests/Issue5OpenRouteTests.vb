@@ -1,0 +1,197 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+
+Public Class Issue5OpenRouteTests
+    Private Shared ReadOnly Names As String() = {"First", "Second", "Third", "Last"}
+
+    Private Shared Function Jumps(ByVal f As CMainForm) As String()
+        Return f.mnuJump.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text).ToArray()
+    End Function
+
+    Private Shared Sub Click(ByVal item As MenuItem)
+        Assert.True(item.Enabled, item.Text)
+        item.PerformClick()
+    End Sub
+
+    ' In viewer mode the overlay shows the train's location; the next step reads it.
+    Private Shared Function ShowLocation() As Action(Of CMainForm)
+        Return Sub(f) Click(f.mnuViewer)
+    End Function
+
+    Private Shared Function AssertLocation(ByVal expected As Double, ByVal tolerance As Double) As Action(Of CMainForm)
+        Return Sub(f)
+                   Dim m As Match = Regex.Match(MainFormRunner.Overlay(f), "Location: ([0-9.]+) m")
+                   Assert.True(m.Success, MainFormRunner.Overlay(f))
+                   Assert.InRange(Double.Parse(m.Groups(1).Value), expected - tolerance, expected + tolerance)
+                   Click(f.mnuViewer)
+               End Sub
+    End Function
+
+    Private Shared Sub DevelopmentMode()
+        StateInfo.SetKeyName("evtarel", "bve")
+        StateInfo.OpenWritable()
+        StateInfo.SetValue("DevelopmentMode", 1)
+        StateInfo.Close()
+    End Sub
+
+    Private Shared Function Dialog(Of T As Form)() As T
+        Dim d As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+        Assert.NotNull(d)
+        Return d
+    End Function
+
+    Private Shared Function Log() As CErrorForm
+        Return Dialog(Of CErrorForm)()
+    End Function
+
+    Private Shared Sub Drop(ByVal f As CMainForm, ByVal path As String)
+        Dim e As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {path}), 0, 0, 0, DragDropEffects.Copy Or DragDropEffects.Move, DragDropEffects.None)
+        GetType(Control).GetMethod("OnDragEnter", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {e})
+        Assert.Equal(DragDropEffects.Copy, e.Effect)
+        GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {e})
+    End Sub
+
+    Private Shared Sub Press(ByVal f As CMainForm, ByVal k As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {New KeyEventArgs(k)})
+    End Sub
+
+    <Fact>
+    Public Sub OpeningByArgumentPutsTheTrainAtStation1AtItsArrival()
+        If ChildProcess.Spawn() Then Return
+        DevelopmentMode()
+        MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
+            Sub(f)
+                Assert.Equal(Names, Jumps(f))
+                Assert.StartsWith("10:00:0", MainFormRunner.Overlay(f))
+                Assert.True(f.mnuFileColse.Enabled)
+            End Sub,
+            ShowLocation(), AssertLocation(10, 1))
+    End Sub
+
+    <Fact>
+    Public Sub OpeningFromTheMenuLoadsTheChosenFile()
+        If ChildProcess.Spawn() Then Return
+        MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
+            Sub(f) f.BeginInvoke(New Action(Sub() Click(f.mnuFileOpen))),
+            Sub(f)
+                Dim d As Form = Application.OpenForms.Cast(Of Form).First(Function(x) x.Text = "Open" AndAlso x IsNot f)
+                d.Controls.OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = Path.Combine(MainFormRunner.DataDir, "railway/route/issue5_overrun.csv")
+                d.Controls.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+            End Sub,
+            Sub(f)
+                Assert.Equal({"First", "Last"}, Jumps(f))
+                Assert.StartsWith("10:00:0", MainFormRunner.Overlay(f))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DroppingARouteGivesWhatTheArgumentGives()
+        If ChildProcess.Spawn() Then Return
+        DevelopmentMode()
+        Dim byArgument As String = Nothing
+        MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
+            Sub(f)
+                byArgument = String.Join("|", Jumps(f)) & MainFormRunner.Overlay(f).Substring(0, 7)
+                Click(f.mnuJump.MenuItems(2))
+            End Sub,
+            Sub(f) Drop(f, MainFormRunner.Route("sample.csv")),
+            Sub(f) Assert.Equal(byArgument, String.Join("|", Jumps(f)) & MainFormRunner.Overlay(f).Substring(0, 7)),
+            ShowLocation(), AssertLocation(10, 1))
+    End Sub
+
+    <Fact>
+    Public Sub CloseEmptiesTheDocument()
+        If ChildProcess.Spawn() Then Return
+        MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
+            Sub(f) Click(f.mnuFileColse),
+            Sub(f)
+                Assert.Empty(Jumps(f))
+                Assert.False(f.mnuJump.Enabled Or f.mnuRestart.Enabled Or f.mnuFileColse.Enabled)
+                Assert.DoesNotContain("km/h", MainFormRunner.Overlay(f))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub JumpAndRestartMoveTheTrain()
+        If ChildProcess.Spawn() Then Return
+        DevelopmentMode()
+        MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
+            Sub(f) Click(f.mnuJump.MenuItems(2)),
+            Sub(f) Assert.StartsWith("10:04:0", MainFormRunner.Overlay(f)),
+            ShowLocation(), AssertLocation(910, 0.5),
+            Sub(f) Click(f.mnuRestart),
+            Sub(f) Assert.StartsWith("10:00:0", MainFormRunner.Overlay(f)),
+            ShowLocation(), AssertLocation(10, 1))
+    End Sub
+
+    <Fact>
+    Public Sub MistakesAreLoggedIgnoreGoesOnAbortUnloads()
+        If ChildProcess.Spawn() Then Return
+        MainFormRunner.Run(MainFormRunner.Route("mistakes.csv"),
+            Sub(f)
+                Assert.Equal(2, Regex.Matches(Log().txtLog.Text, "mistakes\.csv\((3|6)\) ").Count)
+                Log().btnOk.PerformClick()
+            End Sub,
+            Sub(f)
+                Assert.Equal({"First", "Last"}, Jumps(f))
+                f.BeginInvoke(New Action(Sub() Drop(f, MainFormRunner.Route("mistakes.csv"))))
+            End Sub,
+            Sub(f) Log().btnCancel.PerformClick(),
+            Sub(f)
+                Assert.Empty(Jumps(f))
+                Assert.False(f.mnuFileColse.Enabled)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ARouteWhoseTrainFolderIsMissingIsRefused()
+        If ChildProcess.Spawn() Then Return
+        MainFormRunner.Run(MainFormRunner.Route("notrain.csv"),
+            Sub(f)
+                Assert.Contains("train\missing", Log().txtLog.Text)
+                Log().btnOk.PerformClick()
+            End Sub,
+            Sub(f)
+                Assert.Empty(Jumps(f))
+                Assert.False(f.mnuFileColse.Enabled)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub F5ReloadsTheRouteAndShiftF5OnlyTheTrain()
+        If ChildProcess.Spawn() Then Return
+        DevelopmentMode()
+        Dim route As String = Path.Combine(MainFormRunner.DataDir, "railway/route/issue5_reload.csv")
+        Dim text As String = File.ReadAllText(Path.Combine(MainFormRunner.DataDir, "railway/route/sample.csv"))
+        File.WriteAllText(route, text)
+        MainFormRunner.Run(MainFormRunner.Route("issue5_reload.csv"),
+            Sub(f)
+                Click(f.mnuJump.MenuItems(2))
+                File.WriteAllText(route, text.Replace("Third", "Renamed"))
+            End Sub,
+            Sub(f) Press(f, Keys.F5),
+            Sub(f)
+                Assert.Equal({"First", "Second", "Renamed", "Last"}, Jumps(f))
+                File.WriteAllText(route, text)
+            End Sub,
+            ShowLocation(), AssertLocation(910, 0.5),
+            Sub(f) Press(f, Keys.F5 Or Keys.Shift),
+            Sub(f) Assert.Equal({"First", "Second", "Renamed", "Last"}, Jumps(f)),
+            ShowLocation(), AssertLocation(910, 0.5))
+    End Sub
+    <Fact>
+    Public Sub TheTrainCanBeDrivenPastTheLastStopToTheRouteEnd()
+        If ChildProcess.Spawn() Then Return
+        DevelopmentMode()
+        Dim ka As New CKeyAssign
+        Dim strokes As New List(Of Keys)(Enumerable.Repeat(CType(ka(CKeyAssign.EKeyIndex.b_r), Keys), 10))
+        strokes.AddRange(Enumerable.Repeat(CType(ka(CKeyAssign.EKeyIndex.p_p), Keys), 5))
+        strokes.Add(Keys.F8)
+        Dim wait As Action(Of CMainForm) = Sub(f) Assert.True(f.mnuFileColse.Enabled)
+        MainFormRunner.Run(MainFormRunner.Route("issue5_overrun.csv"),
+            Sub(f) strokes.ForEach(Sub(k) Press(f, k)),
+            wait, wait, wait, wait, wait, wait, wait, wait, wait, wait,
+            ShowLocation(), AssertLocation(900, 0.5))
+    End Sub
+End Class
