@@ -35,14 +35,10 @@ Public Class Issue5OpenRouteTests
         StateInfo.Close()
     End Sub
 
-    Private Shared Function Dialog(Of T As Form)() As T
-        Dim d As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+    Private Shared Function Log() As CErrorForm
+        Dim d As CErrorForm = Application.OpenForms.OfType(Of CErrorForm)().FirstOrDefault()
         Assert.NotNull(d)
         Return d
-    End Function
-
-    Private Shared Function Log() As CErrorForm
-        Return Dialog(Of CErrorForm)()
     End Function
 
     Private Shared Sub Drop(ByVal f As CMainForm, ByVal path As String)
