@@ -73,4 +73,58 @@ Public Class Issue7DriverTextsTests
             End Sub,
             Sub(f) Assert.DoesNotContain(ADVICE, MainFormRunner.Overlay(f)))
     End Sub
+
+    <Fact>
+    Public Sub StopShowsItsScore()
+        If ChildProcess.Spawn() Then Return
+        DevelopmentMode()
+        Dim score As String = ""
+        Dim steps As New List(Of Action(Of CMainForm)) From {
+            Sub(f) Key(f, Keys.F6, Keys.F8), Sub(f) Key(f, Keys.F8),
+            Sub(f) Key(f, Keys.Shift Or Keys.F7, Keys.Shift Or Keys.F7, Keys.OemQuestion)}
+        For i As Integer = 1 To 70
+            steps.Add(Sub(f) If score = "" Then score = Regex.Match(MainFormRunner.Overlay(f), "Stop position.*").Value)
+        Next
+        MainFormRunner.Run(MainFormRunner.Route("issue7.csv"), steps.ToArray())
+        Assert.Matches("^Stop position: -19\d\.\d\d m   Delay: [+-]?\d+ s$", score)
+    End Sub
+
+    <Fact>
+    Public Sub ViewerMovesTheCameraAndShowsWhereItIs()
+        If ChildProcess.Spawn() Then Return
+        DevelopmentMode()
+        Dim start As Double
+        Dim steps As New List(Of Action(Of CMainForm)) From {
+            Sub(f) f.mnuViewer.PerformClick(),
+            Sub(f)
+                Assert.Matches("^X: 0.00 m   Y: 0.00 m\nLocation: \d+\.\d\d m\n$", MainFormRunner.Overlay(f))
+                start = Number(f, "Location: ([\d.]+)")
+                Raise(f, "OnKeyDown", Keys.Up)
+                Raise(f, "OnKeyDown", Keys.Right)
+                Raise(f, "OnKeyDown", Keys.F)
+            End Sub,
+            Sub(f)
+                Raise(f, "OnKeyUp", Keys.Up)
+                Raise(f, "OnKeyUp", Keys.Right)
+                Raise(f, "OnKeyUp", Keys.F)
+            End Sub,
+            Sub(f)
+                Assert.True(Number(f, "X: ([-\d.]+)") > 0)
+                Assert.True(Number(f, "Y: ([-\d.]+)") > 0)
+                Assert.True(Number(f, "Location: ([-\d.]+)") > start)
+                Key(f, Keys.F3)
+                Assert.Matches("^Location: [\d.]+ m\n$", MainFormRunner.Overlay(f))
+                Key(f, Keys.F3)
+                Assert.Equal("", MainFormRunner.Overlay(f))
+                Key(f, Keys.F3)
+                f.mnuViewer.PerformClick()
+            End Sub,
+            Sub(f)
+                Assert.False(f.mnuViewer.Checked)
+                Assert.EndsWith(" km/h" & vbLf & "F  N  B5" & vbLf, MainFormRunner.Overlay(f))
+                f.mnuViewer.PerformClick()
+            End Sub,
+            Sub(f) Assert.StartsWith("X: 0.00 m   Y: 0.00 m" & vbLf, MainFormRunner.Overlay(f))}
+        MainFormRunner.Run(MainFormRunner.Route("sample.csv"), steps.ToArray())
+    End Sub
 End Class
