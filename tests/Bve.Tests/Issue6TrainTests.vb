@@ -18,6 +18,12 @@ Public Class Issue6TrainTests
         Return CInt(Text.RegularExpressions.Regex.Match(MainFormRunner.Overlay(form), "(\d+) km/h").Groups(1).Value)
     End Function
 
+    Private Shared Function AtsTrace() As Func(Of String())
+        Dim path As String = IO.Path.Combine(Environment.GetEnvironmentVariable("HOME"), "ats.txt")
+        Environment.SetEnvironmentVariable("BVE_ATS_TRACE", path)
+        Return Function() IO.File.ReadAllLines(path)
+    End Function
+
     Private Shared Sub DevelopmentMode()
         MainFormRunner.Start()
         StateInfo.OpenWritable()
@@ -52,6 +58,7 @@ Public Class Issue6TrainTests
     <Fact>
     Public Sub TrainFolderOpensAndItsMistakeIsLogged()
         If ChildProcess.Spawn() Then Return
+        Dim ats As Func(Of String()) = AtsTrace()
         MainFormRunner.Run(MainFormRunner.Route("issue6.csv"),
             Sub(f)
                 Dim log As CErrorForm = Application.OpenForms.OfType(Of CErrorForm)().Single()
@@ -62,14 +69,14 @@ Public Class Issue6TrainTests
                 log.btnOk.PerformClick()
             End Sub,
             Sub(f) Assert.Contains("10:00:0", MainFormRunner.Overlay(f)),
-            Sub(f) Assert.Equal(1, CType(Field(f, "_atsGauge"), Integer())(8)))
+            Sub(f) Assert.Contains("Load", ats()))
     End Sub
 
     <Fact>
     Public Sub AtsKeysHornsSignalsAndBeaconsReachThePlugin()
         If ChildProcess.Spawn() Then Return
         DevelopmentMode()
-        Dim seen As Func(Of CMainForm, Integer()) = Function(f) CType(Field(f, "_atsGauge"), Integer())
+        Dim ats As Func(Of String()) = AtsTrace()
         Dim signals As Integer
         MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
             Sub(f)
@@ -77,17 +84,17 @@ Public Class Issue6TrainTests
                 Press(f, Keys.J)
             End Sub,
             Sub(f)
-                Assert.Equal(New Integer() {7, 7, 2}, seen(f).Take(3).ToArray())
-                Assert.Equal(0, seen(f)(5))
-                signals = seen(f)(3)
+                Assert.Equal({"KeyDown 6", "KeyUp 6", "HornBlow 1"}, ats().Where(Function(l) l.StartsWith("Key") OrElse l.StartsWith("Horn")))
+                Assert.DoesNotContain(ats(), Function(l) l.StartsWith("SetBeaconData"))
+                signals = ats().Count(Function(l) l.StartsWith("SetSignal"))
                 Press(f, Keys.F8)
                 Press(f, Keys.Oemcomma, 9)
                 Press(f, Keys.Z, 4)
             End Sub,
             Sub(f) Press(f, Keys.Oemcomma),
             Sub(f)
-                Assert.True(seen(f)(5) > 0)
-                Assert.True(seen(f)(3) > signals)
+                Assert.Contains(ats(), Function(l) l.StartsWith("SetBeaconData 0 "))
+                Assert.True(ats().Count(Function(l) l.StartsWith("SetSignal")) > signals)
             End Sub)
     End Sub
 
@@ -95,12 +102,13 @@ Public Class Issue6TrainTests
     Public Sub StopInTheWindowOpensTheStationSideDoors()
         If ChildProcess.Spawn() Then Return
         DevelopmentMode()
-        Dim doors As Func(Of CMainForm, Integer) = Function(f) CType(Field(f, "_atsGauge"), Integer())(8)
+        Dim ats As Func(Of String()) = AtsTrace()
+        Dim doors As Func(Of String) = Function() ats().Last(Function(l) l.StartsWith("Door"))
         MainFormRunner.Run(MainFormRunner.Route("issue6.csv"),
             Sub(f) Application.OpenForms.OfType(Of CErrorForm)().Single().btnOk.PerformClick(),
             Sub(f) Press(f, Keys.F8),
             Sub(f) Return,
-            Sub(f) Assert.Equal(2, doors(f)),
+            Sub(f) Assert.Equal("DoorClose", doors()),
             Sub(f)
                 Press(f, Keys.Oemcomma, 9)
                 Press(f, Keys.F)
@@ -112,7 +120,7 @@ Public Class Issue6TrainTests
             End Sub,
             Sub(f) Assert.Equal(0, Speed(f)),
             Sub(f)
-                Assert.Equal(1, doors(f))
+                Assert.Equal("DoorOpen", doors())
                 Assert.NotEqual(0, CType(Field(f, "_doorsL"), CDoors).NumOfOpen)
                 Assert.Equal(0, CType(Field(f, "_doorsR"), CDoors).NumOfOpen)
             End Sub)
