@@ -599,7 +599,7 @@ Partial Public Class CMainForm
     <STAThread()> Public Shared Sub Main(ByVal commandArgs() As String)
         ' The count includes this process, so two or more means another copy with the same process
         ' name is already running.
-        If Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).Length >= 2 Then
+        If ProcessCount.ByName(Process.GetCurrentProcess.ProcessName) >= 2 Then
             MessageBox.Show(String.Format("{0} has already started.", APPTITLE), APPTITLE, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return
         End If

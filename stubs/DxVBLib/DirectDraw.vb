@@ -15,6 +15,8 @@ Namespace DxVBLib
             _width = w
             _height = h
             _bpp = bpp
+            ' Exclusive full screen gives the window the whole screen of the new mode.
+            If (_level And CONST_DDSCLFLAGS.DDSCL_FULLSCREEN) <> 0 Then System.Windows.Forms.Control.FromHandle(New IntPtr(_hwnd)).Bounds = New System.Drawing.Rectangle(0, 0, w, h)
         End Sub
 
         Public Sub RestoreDisplayMode()

@@ -1,0 +1,211 @@
+Imports System.Diagnostics
+Imports System.IO
+
+Public Class Issue4StartTests
+    Private Shared Function Open(Of T As Form)() As T
+        For Each f As Form In Application.OpenForms
+            If TypeOf f Is T AndAlso f.Visible Then Return CType(f, T)
+        Next
+        Return Nothing
+    End Function
+
+    ' The open-file dialog and message boxes are the runtime's own forms: found by their title.
+    Private Shared Function Dialog(ByVal title As String) As Form
+        For Each f As Form In Application.OpenForms
+            If f.Text = title AndAlso f.Visible Then Return f
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Sub Click(ByVal parent As Control, ByVal text As String)
+        CType(Find(parent, text), Button).PerformClick()
+    End Sub
+
+    Private Shared Function Find(ByVal parent As Control, ByVal text As String) As Control
+        For Each c As Control In parent.Controls
+            If c.Text = text Then Return c
+            Dim d As Control = Find(c, text)
+            If d IsNot Nothing Then Return d
+        Next
+        Return Nothing
+    End Function
+
+    ' A click that opens a modal dialog returns only when it closes, so it is queued.
+    Private Shared Sub Later(ByVal f As Form, ByVal a As Action)
+        f.BeginInvoke(a)
+    End Sub
+
+    Private Shared Sub CancelOpen(ByVal f As CMainForm)
+        Click(Dialog("Open"), "Cancel")
+    End Sub
+
+    <Fact>
+    Public Sub StartShowsTheDisplayDialogThenTheMainWindow()
+        If ChildProcess.Spawn() Then Return
+        ' Each step waits for its window: it returns False while that is not open yet.
+        Dim steps As New Queue(Of Func(Of Boolean))
+        steps.Enqueue(Function()
+                          Dim dc As CDisplayConfig = Open(Of CDisplayConfig)()
+                          If dc Is Nothing Then Return False
+                          Assert.True(dc.radFullscreen.Checked)
+                          dc.radWindow.Checked = True
+                          dc.btnOk.PerformClick()
+                          Return True
+                      End Function)
+        steps.Enqueue(Function()
+                          If Dialog("Open") Is Nothing Then Return False
+                          CancelOpen(Nothing)
+                          Return True
+                      End Function)
+        steps.Enqueue(Function()
+                          Dim f As CMainForm = Open(Of CMainForm)()
+                          If f Is Nothing OrElse Dialog("Open") IsNot Nothing Then Return False
+                          Assert.Equal(vbLf, MainFormRunner.Overlay(f))
+                          Later(f, Sub() f.mnuExit.PerformClick())
+                          Return True
+                      End Function)
+        Dim timer As New Timer
+        timer.Interval = 300
+        Dim failure As Exception = Nothing
+        AddHandler timer.Tick, Sub()
+                                   Try
+                                       If steps.Count > 0 AndAlso steps.Peek()() Then steps.Dequeue()
+                                   Catch ex As Exception
+                                       failure = ex
+                                       steps.Clear()
+                                       For Each f As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+                                           f.Close()
+                                       Next
+                                   End Try
+                               End Sub
+        timer.Start()
+        CMainForm.Main(New String() {})
+        timer.Dispose()
+        If failure IsNot Nothing Then Throw New Exception("a step failed", failure)
+        Assert.Equal(0, steps.Count)
+        Assert.False(New CDisplayConfig().Fullscreen)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutARouteTheWindowWaitsWithTheHomeScreenAndItsMenu()
+        If ChildProcess.Spawn() Then Return
+        MainFormRunner.Run("",
+            AddressOf CancelOpen,
+            Sub(f)
+                Assert.Null(Dialog("Open"))
+                Assert.True(f.Visible)
+                Assert.Equal(vbLf, MainFormRunner.Overlay(f))
+                Dim shown As New List(Of String)
+                For Each m As MenuItem In f.ContextMenu.MenuItems
+                    If m.Visible Then shown.Add(m.Text & If(m.Enabled, "", " (off)"))
+                Next
+                Assert.Equal(New String() {"&Open...", "&Jump to Station (off)", "&Restart (off)", "&Close Train (off)", "-",
+                                           "O&ptions...", "&Display Settings...", "-", "&About...", "-", "E&xit"}, shown.ToArray())
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub OptionsChoiceIsKeptAtTheNextStart()
+        If ChildProcess.Spawn() Then Return
+        Directory.CreateDirectory(Path.Combine(Application.StartupPath, "key assignments"))
+        MainFormRunner.Run("",
+            AddressOf CancelOpen,
+            Sub(f)
+                Assert.False(f.mnuViewer.Visible)
+                Later(f, Sub() f.mnuOption.PerformClick())
+            End Sub,
+            Sub(f) Later(f, Sub() Click(Open(Of COption)(), "Keys...")),
+            Sub(f) Open(Of CKeyAssign)().Close(),
+            Sub(f) Later(f, Sub() Click(Open(Of COption)(), "Joystick...")),
+            Sub(f) Open(Of Joystick)().Close(),
+            Sub(f)
+                Dim opt As COption = Open(Of COption)()
+                CType(Find(opt, "Development mode"), CheckBox).Checked = True
+                CType(Find(opt, "Fog"), CheckBox).Checked = False
+                Click(opt, "OK")
+            End Sub,
+            Sub(f) Assert.True(f.mnuViewer.Visible))
+        MainFormRunner.Run("",
+            AddressOf CancelOpen,
+            Sub(f)
+                Assert.True(f.mnuViewer.Visible)
+                Later(f, Sub() f.mnuOption.PerformClick())
+            End Sub,
+            Sub(f)
+                Dim opt As COption = Open(Of COption)()
+                Assert.False(CType(Find(opt, "Fog"), CheckBox).Checked)
+                Click(opt, "Cancel")
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DisplaySettingsChoiceAsksForARestartAndIsKept()
+        If ChildProcess.Spawn() Then Return
+        MainFormRunner.Run("",
+            AddressOf CancelOpen,
+            Sub(f) Later(f, Sub() f.mnuConfigDisplay.PerformClick()),
+            Sub(f)
+                Dim dc As CDisplayConfig = Open(Of CDisplayConfig)()
+                dc.chkConfirm.Checked = False
+                dc.btnOk.PerformClick()
+            End Sub,
+            Sub(f) Click(Dialog(CMainForm.APPTITLE), "OK"))
+        Assert.False(New CDisplayConfig().ShowWhenStart)
+    End Sub
+
+    <Fact>
+    Public Sub AboutOpensAndExitAsksWhileATrainIsOpen()
+        If ChildProcess.Spawn() Then Return
+        MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
+            Sub(f) Later(f, Sub() f.mnuAbout.PerformClick()),
+            Sub(f) Click(Open(Of CAboutForm)(), "OK"),
+            Sub(f)
+                Assert.Null(Open(Of CAboutForm)())
+                Later(f, Sub() f.mnuExit.PerformClick())
+            End Sub,
+            Sub(f) Click(Dialog(CMainForm.APPTITLE), "No"),
+            Sub(f)
+                Assert.True(f.Visible)
+                Later(f, Sub() f.mnuExit.PerformClick())
+            End Sub,
+            Sub(f) Click(Dialog(CMainForm.APPTITLE), "Yes"))
+    End Sub
+
+    <Fact>
+    Public Sub ASecondStartSaysItHasAlreadyStarted()
+        Dim dir As String = Path.GetDirectoryName(GetType(CMainForm).Assembly.Location)
+        Dim home As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "bvetest" & Guid.NewGuid().ToString("N"))).FullName
+        Dim first As Process = Start(dir, home)
+        Dim second As Process = Nothing
+        Try
+            Assert.True(WaitForWindow("Display Settings"))
+            second = Start(dir, home)
+            Assert.True(WaitForWindow(CMainForm.APPTITLE))
+        Finally
+            first.Kill()
+            If second IsNot Nothing AndAlso Not second.HasExited Then second.Kill()
+        End Try
+    End Sub
+
+    Private Shared Function Start(ByVal dir As String, ByVal home As String) As Process
+        Dim info As New ProcessStartInfo("mono", "Bve.exe")
+        info.UseShellExecute = False
+        info.WorkingDirectory = dir
+        info.EnvironmentVariables("HOME") = home
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Return Process.Start(info)
+    End Function
+
+    Private Shared Function WaitForWindow(ByVal title As String) As Boolean
+        For i As Integer = 1 To 60
+            Dim info As New ProcessStartInfo("xwininfo", "-root -tree")
+            info.UseShellExecute = False
+            info.RedirectStandardOutput = True
+            Using p As Process = Process.Start(info)
+                If p.StandardOutput.ReadToEnd().Contains("""" & title & """: (") Then Return True
+            End Using
+            Threading.Thread.Sleep(500)
+        Next
+        Return False
+    End Function
+End Class
