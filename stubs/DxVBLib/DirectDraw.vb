@@ -48,7 +48,15 @@ Namespace DxVBLib
 
         Public Sub SetHWnd(ByVal hwnd As Integer)
             _hwnd = hwnd
+            ' The window's size, set just before, reaches the X server before anyone asks it.
+            Dim x11 As Type = Type.GetType("System.Windows.Forms.XplatUIX11, System.Windows.Forms")
+            Dim display As Object = If(x11 Is Nothing, Nothing, x11.GetField("DisplayHandle", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing))
+            If display IsNot Nothing Then XSync(CType(display, IntPtr), False)
         End Sub
+
+        <Runtime.InteropServices.DllImport("libX11.so.6")>
+        Private Shared Function XSync(ByVal display As IntPtr, ByVal discard As Boolean) As Integer
+        End Function
     End Class
 
     Public Class DirectDrawSurface4

@@ -107,7 +107,6 @@ Public Class Issue4StartTests
     <Fact>
     Public Sub OptionsChoiceIsKeptAtTheNextStart()
         If ChildProcess.Spawn() Then Return
-        Directory.CreateDirectory(Path.Combine(Application.StartupPath, "key assignments"))
         MainFormRunner.Run("",
             AddressOf CancelOpen,
             Sub(f)

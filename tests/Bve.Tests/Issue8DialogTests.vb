@@ -35,7 +35,6 @@ Public Class Issue8DialogTests
         If ChildProcess.Spawn() Then Return
         Dim route As String = MainFormRunner.Route("sample.csv")
         Dim profile As String = Path.Combine(Application.StartupPath, "key assignments", "issue8.cfg")
-        Directory.CreateDirectory(Path.GetDirectoryName(profile))
         MainFormRunner.Run(route,
             Sub(f) Later(f, Sub() f.mnuOption.PerformClick()),
             Sub(f) Later(f, Sub() CType(Find(Open(Of COption)(), "Keys..."), Button).PerformClick()),
