@@ -2,41 +2,8 @@ Imports System.Diagnostics
 Imports System.IO
 
 Public Class Issue4StartTests
-    Private Shared Function Open(Of T As Form)() As T
-        For Each f As Form In Application.OpenForms
-            If TypeOf f Is T AndAlso f.Visible Then Return CType(f, T)
-        Next
-        Return Nothing
-    End Function
-
-    ' The open-file dialog and message boxes are the runtime's own forms: found by their title.
-    Private Shared Function Dialog(ByVal title As String) As Form
-        For Each f As Form In Application.OpenForms
-            If f.Text = title AndAlso f.Visible Then Return f
-        Next
-        Return Nothing
-    End Function
-
-    Private Shared Sub Click(ByVal parent As Control, ByVal text As String)
-        CType(Find(parent, text), Button).PerformClick()
-    End Sub
-
-    Private Shared Function Find(ByVal parent As Control, ByVal text As String) As Control
-        For Each c As Control In parent.Controls
-            If c.Text = text Then Return c
-            Dim d As Control = Find(c, text)
-            If d IsNot Nothing Then Return d
-        Next
-        Return Nothing
-    End Function
-
-    ' A click that opens a modal dialog returns only when it closes, so it is queued.
-    Private Shared Sub Later(ByVal f As Form, ByVal a As Action)
-        f.BeginInvoke(a)
-    End Sub
-
     Private Shared Sub CancelOpen(ByVal f As CMainForm)
-        Click(Dialog("Open"), "Cancel")
+        MainFormRunner.ClickButton(MainFormRunner.FindDialog("Open"), "Cancel")
     End Sub
 
     <Fact>
@@ -45,7 +12,7 @@ Public Class Issue4StartTests
         ' Each step waits for its window: it returns False while that is not open yet.
         Dim steps As New Queue(Of Func(Of Boolean))
         steps.Enqueue(Function()
-                          Dim dc As CDisplayConfig = Open(Of CDisplayConfig)()
+                          Dim dc As CDisplayConfig = MainFormRunner.OpenForm(Of CDisplayConfig)()
                           If dc Is Nothing Then Return False
                           Assert.True(dc.radFullscreen.Checked)
                           dc.radWindow.Checked = True
@@ -53,15 +20,15 @@ Public Class Issue4StartTests
                           Return True
                       End Function)
         steps.Enqueue(Function()
-                          If Dialog("Open") Is Nothing Then Return False
+                          If MainFormRunner.FindDialog("Open") Is Nothing Then Return False
                           CancelOpen(Nothing)
                           Return True
                       End Function)
         steps.Enqueue(Function()
-                          Dim f As CMainForm = Open(Of CMainForm)()
-                          If f Is Nothing OrElse Dialog("Open") IsNot Nothing Then Return False
+                          Dim f As CMainForm = MainFormRunner.OpenForm(Of CMainForm)()
+                          If f Is Nothing OrElse MainFormRunner.FindDialog("Open") IsNot Nothing Then Return False
                           Assert.Equal(vbLf, MainFormRunner.Overlay(f))
-                          Later(f, Sub() f.mnuExit.PerformClick())
+                          MainFormRunner.ClickMenuLater(f, f.mnuExit)
                           Return True
                       End Function)
         Dim timer As New Timer
@@ -92,7 +59,7 @@ Public Class Issue4StartTests
         MainFormRunner.Run("",
             AddressOf CancelOpen,
             Sub(f)
-                Assert.Null(Dialog("Open"))
+                Assert.Null(MainFormRunner.FindDialog("Open"))
                 Assert.True(f.Visible)
                 Assert.Equal(vbLf, MainFormRunner.Overlay(f))
                 Dim shown As New List(Of String)
@@ -111,29 +78,29 @@ Public Class Issue4StartTests
             AddressOf CancelOpen,
             Sub(f)
                 Assert.False(f.mnuViewer.Visible)
-                Later(f, Sub() f.mnuOption.PerformClick())
+                MainFormRunner.ClickMenuLater(f, f.mnuOption)
             End Sub,
-            Sub(f) Later(f, Sub() Click(Open(Of COption)(), "Keys...")),
-            Sub(f) Open(Of CKeyAssign)().Close(),
-            Sub(f) Later(f, Sub() Click(Open(Of COption)(), "Joystick...")),
-            Sub(f) Open(Of Joystick)().Close(),
+            Sub(f) MainFormRunner.ClickButtonLater(f, MainFormRunner.OpenForm(Of COption)(), "Keys..."),
+            Sub(f) MainFormRunner.OpenForm(Of CKeyAssign)().Close(),
+            Sub(f) MainFormRunner.ClickButtonLater(f, MainFormRunner.OpenForm(Of COption)(), "Joystick..."),
+            Sub(f) MainFormRunner.OpenForm(Of Joystick)().Close(),
             Sub(f)
-                Dim opt As COption = Open(Of COption)()
-                CType(Find(opt, "Development mode"), CheckBox).Checked = True
-                CType(Find(opt, "Fog"), CheckBox).Checked = False
-                Click(opt, "OK")
+                Dim opt As COption = MainFormRunner.OpenForm(Of COption)()
+                CType(MainFormRunner.FindControl(opt, "Development mode"), CheckBox).Checked = True
+                CType(MainFormRunner.FindControl(opt, "Fog"), CheckBox).Checked = False
+                MainFormRunner.ClickButton(opt, "OK")
             End Sub,
             Sub(f) Assert.True(f.mnuViewer.Visible))
         MainFormRunner.Run("",
             AddressOf CancelOpen,
             Sub(f)
                 Assert.True(f.mnuViewer.Visible)
-                Later(f, Sub() f.mnuOption.PerformClick())
+                MainFormRunner.ClickMenuLater(f, f.mnuOption)
             End Sub,
             Sub(f)
-                Dim opt As COption = Open(Of COption)()
-                Assert.False(CType(Find(opt, "Fog"), CheckBox).Checked)
-                Click(opt, "Cancel")
+                Dim opt As COption = MainFormRunner.OpenForm(Of COption)()
+                Assert.False(CType(MainFormRunner.FindControl(opt, "Fog"), CheckBox).Checked)
+                MainFormRunner.ClickButton(opt, "Cancel")
             End Sub)
     End Sub
 
@@ -142,13 +109,13 @@ Public Class Issue4StartTests
         If ChildProcess.Spawn() Then Return
         MainFormRunner.Run("",
             AddressOf CancelOpen,
-            Sub(f) Later(f, Sub() f.mnuConfigDisplay.PerformClick()),
+            Sub(f) MainFormRunner.ClickMenuLater(f, f.mnuConfigDisplay),
             Sub(f)
-                Dim dc As CDisplayConfig = Open(Of CDisplayConfig)()
+                Dim dc As CDisplayConfig = MainFormRunner.OpenForm(Of CDisplayConfig)()
                 dc.chkConfirm.Checked = False
                 dc.btnOk.PerformClick()
             End Sub,
-            Sub(f) Click(Dialog(CMainForm.APPTITLE), "OK"))
+            Sub(f) MainFormRunner.ClickButton(MainFormRunner.FindDialog(CMainForm.APPTITLE), "OK"))
         Assert.False(New CDisplayConfig().ShowWhenStart)
     End Sub
 
@@ -156,18 +123,18 @@ Public Class Issue4StartTests
     Public Sub AboutOpensAndExitAsksWhileATrainIsOpen()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
-            Sub(f) Later(f, Sub() f.mnuAbout.PerformClick()),
-            Sub(f) Click(Open(Of CAboutForm)(), "OK"),
+            Sub(f) MainFormRunner.ClickMenuLater(f, f.mnuAbout),
+            Sub(f) MainFormRunner.ClickButton(MainFormRunner.OpenForm(Of CAboutForm)(), "OK"),
             Sub(f)
-                Assert.Null(Open(Of CAboutForm)())
-                Later(f, Sub() f.mnuExit.PerformClick())
+                Assert.Null(MainFormRunner.OpenForm(Of CAboutForm)())
+                MainFormRunner.ClickMenuLater(f, f.mnuExit)
             End Sub,
-            Sub(f) Click(Dialog(CMainForm.APPTITLE), "No"),
+            Sub(f) MainFormRunner.ClickButton(MainFormRunner.FindDialog(CMainForm.APPTITLE), "No"),
             Sub(f)
                 Assert.True(f.Visible)
-                Later(f, Sub() f.mnuExit.PerformClick())
+                MainFormRunner.ClickMenuLater(f, f.mnuExit)
             End Sub,
-            Sub(f) Click(Dialog(CMainForm.APPTITLE), "Yes"))
+            Sub(f) MainFormRunner.ClickButton(MainFormRunner.FindDialog(CMainForm.APPTITLE), "Yes"))
     End Sub
 
     <Fact>

@@ -28,18 +28,16 @@ Public Class Issue5OpenRouteTests
                End Sub
     End Function
 
-    Private Shared Sub DevelopmentMode()
-        StateInfo.SetKeyName("evtarel", "bve")
-        StateInfo.OpenWritable()
-        StateInfo.SetValue("DevelopmentMode", 1)
-        StateInfo.Close()
-    End Sub
-
     Private Shared Function Log() As CErrorForm
-        Dim d As CErrorForm = Application.OpenForms.OfType(Of CErrorForm)().FirstOrDefault()
+        Dim d As CErrorForm = MainFormRunner.OpenForm(Of CErrorForm)()
         Assert.NotNull(d)
         Return d
     End Function
+
+    Private Shared Sub AssertNoRouteIsOpen(ByVal f As CMainForm)
+        Assert.Empty(Jumps(f))
+        Assert.False(f.mnuFileColse.Enabled)
+    End Sub
 
     Private Shared Sub Drop(ByVal f As CMainForm, ByVal path As String)
         Dim e As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {path}), 0, 0, 0, DragDropEffects.Copy Or DragDropEffects.Move, DragDropEffects.None)
@@ -48,14 +46,10 @@ Public Class Issue5OpenRouteTests
         GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {e})
     End Sub
 
-    Private Shared Sub Press(ByVal f As CMainForm, ByVal k As Keys)
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {New KeyEventArgs(k)})
-    End Sub
-
     <Fact>
     Public Sub OpeningByArgumentPutsTheTrainAtStation1AtItsArrival()
         If ChildProcess.Spawn() Then Return
-        DevelopmentMode()
+        MainFormRunner.SetDevelopmentMode()
         MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
             Sub(f)
                 Assert.Equal(Names, Jumps(f))
@@ -69,11 +63,11 @@ Public Class Issue5OpenRouteTests
     Public Sub OpeningFromTheMenuLoadsTheChosenFile()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
-            Sub(f) f.BeginInvoke(New Action(Sub() Click(f.mnuFileOpen))),
+            Sub(f) MainFormRunner.RunLater(f, Sub() Click(f.mnuFileOpen)),
             Sub(f)
-                Dim d As Form = Application.OpenForms.Cast(Of Form).First(Function(x) x.Text = "Open" AndAlso x IsNot f)
+                Dim d As Form = MainFormRunner.FindDialog("Open")
                 d.Controls.OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = Path.Combine(MainFormRunner.DataDir, "railway/route/issue5_overrun.csv")
-                d.Controls.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                MainFormRunner.ClickButton(d, "Open")
             End Sub,
             Sub(f)
                 Assert.Equal({"First", "Last"}, Jumps(f))
@@ -84,7 +78,7 @@ Public Class Issue5OpenRouteTests
     <Fact>
     Public Sub DroppingARouteGivesWhatTheArgumentGives()
         If ChildProcess.Spawn() Then Return
-        DevelopmentMode()
+        MainFormRunner.SetDevelopmentMode()
         Dim byArgument As String = Nothing
         MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
             Sub(f)
@@ -111,7 +105,7 @@ Public Class Issue5OpenRouteTests
     <Fact>
     Public Sub JumpAndRestartMoveTheTrain()
         If ChildProcess.Spawn() Then Return
-        DevelopmentMode()
+        MainFormRunner.SetDevelopmentMode()
         MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
             Sub(f) Click(f.mnuJump.MenuItems(2)),
             Sub(f) Assert.StartsWith("10:04:0", MainFormRunner.Overlay(f)),
@@ -131,13 +125,10 @@ Public Class Issue5OpenRouteTests
             End Sub,
             Sub(f)
                 Assert.Equal({"First", "Last"}, Jumps(f))
-                f.BeginInvoke(New Action(Sub() Drop(f, MainFormRunner.Route("mistakes.csv"))))
+                MainFormRunner.RunLater(f, Sub() Drop(f, MainFormRunner.Route("mistakes.csv")))
             End Sub,
             Sub(f) Log().btnCancel.PerformClick(),
-            Sub(f)
-                Assert.Empty(Jumps(f))
-                Assert.False(f.mnuFileColse.Enabled)
-            End Sub)
+            AddressOf AssertNoRouteIsOpen)
     End Sub
 
     <Fact>
@@ -148,16 +139,13 @@ Public Class Issue5OpenRouteTests
                 Assert.Contains("train\missing", Log().txtLog.Text)
                 Log().btnOk.PerformClick()
             End Sub,
-            Sub(f)
-                Assert.Empty(Jumps(f))
-                Assert.False(f.mnuFileColse.Enabled)
-            End Sub)
+            AddressOf AssertNoRouteIsOpen)
     End Sub
 
     <Fact>
     Public Sub F5ReloadsTheRouteAndShiftF5OnlyTheTrain()
         If ChildProcess.Spawn() Then Return
-        DevelopmentMode()
+        MainFormRunner.SetDevelopmentMode()
         Dim route As String = Path.Combine(MainFormRunner.DataDir, "railway/route/issue5_reload.csv")
         Dim text As String = File.ReadAllText(Path.Combine(MainFormRunner.DataDir, "railway/route/sample.csv"))
         File.WriteAllText(route, text)
@@ -166,28 +154,28 @@ Public Class Issue5OpenRouteTests
                 Click(f.mnuJump.MenuItems(2))
                 File.WriteAllText(route, text.Replace("Third", "Renamed"))
             End Sub,
-            Sub(f) Press(f, Keys.F5),
+            Sub(f) MainFormRunner.KeyDown(f, Keys.F5),
             Sub(f)
                 Assert.Equal({"First", "Second", "Renamed", "Last"}, Jumps(f))
                 File.WriteAllText(route, text)
             End Sub,
             ShowLocation(), AssertLocation(910, 0.5),
-            Sub(f) Press(f, Keys.F5 Or Keys.Shift),
+            Sub(f) MainFormRunner.KeyDown(f, Keys.F5 Or Keys.Shift),
             Sub(f) Assert.Equal({"First", "Second", "Renamed", "Last"}, Jumps(f)),
             ShowLocation(), AssertLocation(910, 0.5))
     End Sub
+
     <Fact>
     Public Sub TheTrainCanBeDrivenPastTheLastStopToTheRouteEnd()
         If ChildProcess.Spawn() Then Return
-        DevelopmentMode()
+        MainFormRunner.SetDevelopmentMode()
         Dim ka As New CKeyAssign
         Dim strokes As New List(Of Keys)(Enumerable.Repeat(CType(ka(CKeyAssign.EKeyIndex.b_r), Keys), 10))
         strokes.AddRange(Enumerable.Repeat(CType(ka(CKeyAssign.EKeyIndex.p_p), Keys), 5))
         strokes.Add(Keys.F8)
-        Dim wait As Action(Of CMainForm) = Sub(f) Assert.True(f.mnuFileColse.Enabled)
-        MainFormRunner.Run(MainFormRunner.Route("issue5_overrun.csv"),
-            Sub(f) strokes.ForEach(Sub(k) Press(f, k)),
-            wait, wait, wait, wait, wait, wait, wait, wait, wait, wait,
-            ShowLocation(), AssertLocation(900, 0.5))
+        Dim steps As New List(Of Action(Of CMainForm)) From {Sub(f) MainFormRunner.KeyDown(f, strokes.ToArray())}
+        steps.AddRange(MainFormRunner.RepeatStep(10, Sub(f) Assert.True(f.mnuFileColse.Enabled)))
+        steps.AddRange({ShowLocation(), AssertLocation(900, 0.5)})
+        MainFormRunner.Run(MainFormRunner.Route("issue5_overrun.csv"), steps.ToArray())
     End Sub
 End Class

@@ -1,56 +1,36 @@
-Imports System.Reflection
 Imports System.Text.RegularExpressions
 
 Public Class Issue7DriverTextsTests
-    Private Shared Sub Raise(ByVal form As CMainForm, ByVal name As String, ByVal k As Keys)
-        GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, New Object() {New KeyEventArgs(k)})
-    End Sub
-
-    Private Shared Sub Key(ByVal form As CMainForm, ByVal ParamArray keys() As Keys)
-        For Each k As Keys In keys
-            Raise(form, "OnKeyDown", k)
-            Raise(form, "OnKeyUp", k)
-        Next
-    End Sub
-
-    Private Shared Sub DevelopmentMode()
-        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\evtarel\bve").SetValue("DevelopmentMode", 1)
-    End Sub
-
     Private Shared Function Number(ByVal form As CMainForm, ByVal pattern As String) As Double
         Return Double.Parse(Regex.Match(MainFormRunner.Overlay(form), pattern).Groups(1).Value, Globalization.CultureInfo.InvariantCulture)
-    End Function
-
-    Private Shared Function Wait(ByVal n As Integer) As Action(Of CMainForm)()
-        Return Enumerable.Repeat(Of Action(Of CMainForm))(Sub(f) Return, n).ToArray()
     End Function
 
     <Fact>
     Public Sub DrivingShowsNotchReverserAndSpeedAsTheyChange()
         If ChildProcess.Spawn() Then Return
-        DevelopmentMode()
+        MainFormRunner.SetDevelopmentMode()
         Dim shows As Func(Of String, Action(Of CMainForm)) = Function(line) Sub(f) Assert.EndsWith(line & vbLf, MainFormRunner.Overlay(f))
         Dim steps As New List(Of Action(Of CMainForm)) From {
             Sub(f) Assert.Matches("^(.*\n)?\d\d:\d\d:\d\d\n\d+ fps\n0 km/h\nF  N  B5\n$", MainFormRunner.Overlay(f)),
-            Sub(f) Key(f, Keys.N), shows("N  N  B5"),
-            Sub(f) Key(f, Keys.B), shows("B  N  B5"),
-            Sub(f) Key(f, Keys.F, Keys.F, Keys.OemQuestion), shows("F  N  EB"),
-            Sub(f) Key(f, Keys.Oemcomma), shows("F  N  B7"),
-            Sub(f) Key(f, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Z, Keys.Z, Keys.F8),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.N), shows("N  N  B5"),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.B), shows("B  N  B5"),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.F, Keys.F, Keys.OemQuestion), shows("F  N  EB"),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.Oemcomma), shows("F  N  B7"),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Z, Keys.Z, Keys.F8),
             shows("F  P2  N")}
-        steps.AddRange(Wait(5))
+        steps.AddRange(MainFormRunner.WaitSteps(5))
         steps.Add(Sub(f)
                       Assert.True(Number(f, "(\d+) km/h") > 0)
-                      Key(f, Keys.I)
+                      MainFormRunner.PressKeys(f, Keys.I)
                   End Sub)
         steps.Add(Sub(f)
                       Assert.Matches("^(.*\n)?F  P2  N\n$", MainFormRunner.Overlay(f))
                       Assert.DoesNotContain("km/h", MainFormRunner.Overlay(f))
-                      Key(f, Keys.I)
+                      MainFormRunner.PressKeys(f, Keys.I)
                   End Sub)
         steps.Add(Sub(f)
                       Assert.DoesNotContain("P2", MainFormRunner.Overlay(f))
-                      Key(f, Keys.I)
+                      MainFormRunner.PressKeys(f, Keys.I)
                   End Sub)
         steps.Add(Sub(f) Assert.Contains("km/h" & vbLf & "F  P2  N" & vbLf, MainFormRunner.Overlay(f)))
         MainFormRunner.Run(MainFormRunner.Route("sample.csv"), steps.ToArray())
@@ -59,17 +39,17 @@ Public Class Issue7DriverTextsTests
     <Fact>
     Public Sub AdviceShowsForItsTimeThenGoes()
         If ChildProcess.Spawn() Then Return
-        DevelopmentMode()
+        MainFormRunner.SetDevelopmentMode()
         Const ADVICE As String = "Power was applied with the doors open." & vbLf
         MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
             Sub(f)
                 Assert.DoesNotContain(ADVICE, MainFormRunner.Overlay(f))
-                Key(f, Keys.Z)
+                MainFormRunner.PressKeys(f, Keys.Z)
             End Sub,
-            Sub(f) Key(f, Keys.A),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.A),
             Sub(f)
                 Assert.StartsWith(ADVICE, MainFormRunner.Overlay(f))
-                Key(f, Keys.F8)
+                MainFormRunner.PressKeys(f, Keys.F8)
             End Sub,
             Sub(f) Assert.DoesNotContain(ADVICE, MainFormRunner.Overlay(f)))
     End Sub
@@ -77,14 +57,12 @@ Public Class Issue7DriverTextsTests
     <Fact>
     Public Sub StopShowsItsScore()
         If ChildProcess.Spawn() Then Return
-        DevelopmentMode()
+        MainFormRunner.SetDevelopmentMode()
         Dim score As String = ""
         Dim steps As New List(Of Action(Of CMainForm)) From {
-            Sub(f) Key(f, Keys.F6, Keys.F8), Sub(f) Key(f, Keys.F8),
-            Sub(f) Key(f, Keys.Shift Or Keys.F7, Keys.Shift Or Keys.F7, Keys.OemQuestion)}
-        For i As Integer = 1 To 70
-            steps.Add(Sub(f) If score = "" Then score = Regex.Match(MainFormRunner.Overlay(f), "Stop position.*").Value)
-        Next
+            Sub(f) MainFormRunner.PressKeys(f, Keys.F6, Keys.F8), Sub(f) MainFormRunner.PressKeys(f, Keys.F8),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.Shift Or Keys.F7, Keys.Shift Or Keys.F7, Keys.OemQuestion)}
+        steps.AddRange(MainFormRunner.RepeatStep(70, Sub(f) If score = "" Then score = Regex.Match(MainFormRunner.Overlay(f), "Stop position.*").Value))
         MainFormRunner.Run(MainFormRunner.Route("issue7.csv"), steps.ToArray())
         Assert.Matches("^Stop position: -19\d\.\d\d m   Delay: [+-]?\d+ s$", score)
     End Sub
@@ -92,31 +70,25 @@ Public Class Issue7DriverTextsTests
     <Fact>
     Public Sub ViewerMovesTheCameraAndShowsWhereItIs()
         If ChildProcess.Spawn() Then Return
-        DevelopmentMode()
+        MainFormRunner.SetDevelopmentMode()
         Dim start As Double
         Dim steps As New List(Of Action(Of CMainForm)) From {
             Sub(f) f.mnuViewer.PerformClick(),
             Sub(f)
                 Assert.Matches("^X: 0.00 m   Y: 0.00 m\nLocation: \d+\.\d\d m\n$", MainFormRunner.Overlay(f))
                 start = Number(f, "Location: ([\d.]+)")
-                Raise(f, "OnKeyDown", Keys.Up)
-                Raise(f, "OnKeyDown", Keys.Right)
-                Raise(f, "OnKeyDown", Keys.F)
+                MainFormRunner.KeyDown(f, Keys.Up, Keys.Right, Keys.F)
             End Sub,
-            Sub(f)
-                Raise(f, "OnKeyUp", Keys.Up)
-                Raise(f, "OnKeyUp", Keys.Right)
-                Raise(f, "OnKeyUp", Keys.F)
-            End Sub,
+            Sub(f) MainFormRunner.KeyUp(f, Keys.Up, Keys.Right, Keys.F),
             Sub(f)
                 Assert.True(Number(f, "X: ([-\d.]+)") > 0)
                 Assert.True(Number(f, "Y: ([-\d.]+)") > 0)
                 Assert.True(Number(f, "Location: ([-\d.]+)") > start)
-                Key(f, Keys.F3)
+                MainFormRunner.PressKeys(f, Keys.F3)
                 Assert.Matches("^Location: [\d.]+ m\n$", MainFormRunner.Overlay(f))
-                Key(f, Keys.F3)
+                MainFormRunner.PressKeys(f, Keys.F3)
                 Assert.Equal("", MainFormRunner.Overlay(f))
-                Key(f, Keys.F3)
+                MainFormRunner.PressKeys(f, Keys.F3)
                 f.mnuViewer.PerformClick()
             End Sub,
             Sub(f)

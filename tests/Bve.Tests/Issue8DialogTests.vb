@@ -3,28 +3,9 @@ Imports System.IO
 Imports System.Reflection
 
 Public Class Issue8DialogTests
-    Private Shared Function Open(Of T As Form)() As T
-        For Each f As Form In Application.OpenForms
-            If TypeOf f Is T Then Return CType(f, T)
-        Next
-        Throw New Exception(GetType(T).Name & " is not open")
-    End Function
-
-    ' A click that opens a modal dialog returns only when the dialog closes, so it is queued.
-    Private Shared Sub Later(ByVal f As CMainForm, ByVal click As Action)
-        f.BeginInvoke(click)
-    End Sub
-
-    Private Shared Function Find(ByVal parent As Control, ByVal text As String) As Control
-        For Each c As Control In parent.Controls
-            If c.Text = text Then Return c
-        Next
-        Return Nothing
-    End Function
-
     Private Shared Sub Options(ByVal f As CMainForm, ByVal controller As Integer)
-        Dim o As COption = Open(Of COption)()
-        CType(Find(o, "Keyboard"), ComboBox).SelectedIndex = controller
+        Dim o As COption = MainFormRunner.OpenForm(Of COption)()
+        CType(MainFormRunner.FindControl(o, "Keyboard"), ComboBox).SelectedIndex = controller
         For Each c As Control In o.Controls
             If TypeOf c Is NumericUpDown AndAlso CType(c, NumericUpDown).Maximum = 16 Then CType(c, NumericUpDown).Value = 3
         Next
@@ -36,36 +17,32 @@ Public Class Issue8DialogTests
         Dim route As String = MainFormRunner.Route("sample.csv")
         Dim profile As String = Path.Combine(Application.StartupPath, "key assignments", "issue8.cfg")
         MainFormRunner.Run(route,
-            Sub(f) Later(f, Sub() f.mnuOption.PerformClick()),
-            Sub(f) Later(f, Sub() CType(Find(Open(Of COption)(), "Keys..."), Button).PerformClick()),
-            Sub(f) Later(f, Sub() Open(Of CKeyAssign)().btnPp.PerformClick()),
-            Sub(f) GetType(InputForm).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Open(Of InputForm)(), New Object() {New Message(), Keys.W}),
-            Sub(f) Later(f, Sub() Open(Of CKeyAssign)().btnExport.PerformClick()),
+            Sub(f) MainFormRunner.ClickMenuLater(f, f.mnuOption),
+            Sub(f) MainFormRunner.ClickButtonLater(f, MainFormRunner.OpenForm(Of COption)(), "Keys..."),
+            Sub(f) MainFormRunner.RunLater(f, Sub() MainFormRunner.OpenForm(Of CKeyAssign)().btnPp.PerformClick()),
+            Sub(f) GetType(InputForm).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainFormRunner.OpenForm(Of InputForm)(), New Object() {New Message(), Keys.W}),
+            Sub(f) MainFormRunner.RunLater(f, Sub() MainFormRunner.OpenForm(Of CKeyAssign)().btnExport.PerformClick()),
             Sub(f)
-                Dim box As CInputBox = Open(Of CInputBox)()
-                Find(box, "").Text = "issue8"
-                CType(Find(box, "OK"), Button).PerformClick()
+                Dim box As CInputBox = MainFormRunner.OpenForm(Of CInputBox)()
+                MainFormRunner.FindControl(box, "").Text = "issue8"
+                MainFormRunner.ClickButton(box, "OK")
             End Sub,
             Sub(f)
-                Dim ka As CKeyAssign = Open(Of CKeyAssign)()
+                Dim ka As CKeyAssign = MainFormRunner.OpenForm(Of CKeyAssign)()
                 ka.cbProfile.SelectedItem = "(Default)"
                 Assert.Equal("Z", ka.btnPp.Text)
                 ka.cbProfile.SelectedItem = "issue8"
                 Assert.Equal("W", ka.btnPp.Text)
-                Later(f, Sub() ka.btnDelete.PerformClick())
+                MainFormRunner.RunLater(f, Sub() ka.btnDelete.PerformClick())
             End Sub,
-            Sub(f) CType(Find(Application.OpenForms(Application.OpenForms.Count - 1), "Yes"), Button).PerformClick(),
+            Sub(f) MainFormRunner.ClickButton(Application.OpenForms(Application.OpenForms.Count - 1), "Yes"),
             Sub(f)
                 Assert.False(File.Exists(profile))
-                Open(Of CKeyAssign)().btnOk.PerformClick()
+                MainFormRunner.OpenForm(Of CKeyAssign)().btnOk.PerformClick()
             End Sub,
-            Sub(f) CType(Find(Open(Of COption)(), "OK"), Button).PerformClick())
+            Sub(f) MainFormRunner.ClickButton(MainFormRunner.OpenForm(Of COption)(), "OK"))
         MainFormRunner.Run(route,
-            Sub(f)
-                For Each m As String In New String() {"OnKeyDown", "OnKeyUp"}
-                    GetType(Control).GetMethod(m, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {New KeyEventArgs(Keys.W)})
-                Next
-            End Sub,
+            Sub(f) MainFormRunner.PressKeys(f, Keys.W),
             Sub(f) Assert.Contains("F  P1  B5", MainFormRunner.Overlay(f)))
     End Sub
 
@@ -75,13 +52,13 @@ Public Class Issue8DialogTests
         Dim route As String = MainFormRunner.Route("sample.csv")
         Environment.SetEnvironmentVariable("BVE_JOYSTICK_AXES", "32767,32767,32767,0,32767,65535")
         MainFormRunner.Run(route,
-            Sub(f) Later(f, Sub() f.mnuOption.PerformClick()),
+            Sub(f) MainFormRunner.ClickMenuLater(f, f.mnuOption),
             Sub(f)
                 Options(f, 1)
-                Later(f, Sub() CType(Find(Open(Of COption)(), "Joystick..."), Button).PerformClick())
+                MainFormRunner.ClickButtonLater(f, MainFormRunner.OpenForm(Of COption)(), "Joystick...")
             End Sub,
             Sub(f)
-                Dim j As Joystick = Open(Of Joystick)()
+                Dim j As Joystick = MainFormRunner.OpenForm(Of Joystick)()
                 j.ListBox1.SelectedItem = "Joystick"
                 j.radOne.Checked = True
                 j.cbxOne.SelectedIndex = Joystick.Axises.Rz
@@ -89,7 +66,7 @@ Public Class Issue8DialogTests
                 j.cbxRev.SelectedIndex = Joystick.Axises.Rx
                 j.btnOk.PerformClick()
             End Sub,
-            Sub(f) CType(Find(Open(Of COption)(), "OK"), Button).PerformClick(),
+            Sub(f) MainFormRunner.ClickButton(MainFormRunner.OpenForm(Of COption)(), "OK"),
             Sub(f) Assert.Contains("F  P4  N", MainFormRunner.Overlay(f)))
         Environment.SetEnvironmentVariable("BVE_JOYSTICK_AXES", "32767,32767,32767,65535,32767,0")
         MainFormRunner.Run(route, Sub(f) Assert.Contains("B  N  EB", MainFormRunner.Overlay(f)))
@@ -107,16 +84,16 @@ Public Class Issue8DialogTests
             End While
             Environment.SetEnvironmentVariable("BVE_COMM3", desk & "A")
             MainFormRunner.Run(route,
-                Sub(f) Later(f, Sub() f.mnuOption.PerformClick()),
+                Sub(f) MainFormRunner.ClickMenuLater(f, f.mnuOption),
                 Sub(f)
                     Options(f, 2)
-                    CType(Find(Open(Of COption)(), "OK"), Button).PerformClick()
+                    MainFormRunner.ClickButton(MainFormRunner.OpenForm(Of COption)(), "OK")
                 End Sub,
-                Sub(f) Open(Of TsNotchForm)().btnOk.PerformClick())
+                Sub(f) MainFormRunner.OpenForm(Of TsNotchForm)().btnOk.PerformClick())
             Using desktop As New FileStream(desk & "B", FileMode.Open, FileAccess.Write)
                 MainFormRunner.Run(route,
                     Sub(f)
-                        Dim ts As TsNotchForm = Open(Of TsNotchForm)()
+                        Dim ts As TsNotchForm = MainFormRunner.OpenForm(Of TsNotchForm)()
                         Assert.Equal("D type gear|4|7", ts.txtGear.Text & "|" & ts.txtPower.Text & "|" & ts.txtBrake.Text)
                         ts.btnOk.PerformClick()
                     End Sub,
@@ -138,14 +115,14 @@ Public Class Issue8DialogTests
         Dim route As String = MainFormRunner.Route("mistakes.csv")
         MainFormRunner.Run(route,
             Sub(f)
-                Dim log As CErrorForm = Open(Of CErrorForm)()
+                Dim log As CErrorForm = MainFormRunner.OpenForm(Of CErrorForm)()
                 Assert.Contains("mistakes.csv(3) : Syntax error: Track.Bogus 1", log.txtLog.Text)
                 Assert.Contains("mistakes.csv(6) : ", log.txtLog.Text)
                 log.btnOk.PerformClick()
             End Sub,
             Sub(f) Assert.True(f.mnuFileColse.Enabled))
         MainFormRunner.Run(route,
-            Sub(f) Open(Of CErrorForm)().btnCancel.PerformClick(),
+            Sub(f) MainFormRunner.OpenForm(Of CErrorForm)().btnCancel.PerformClick(),
             Sub(f) Assert.False(f.mnuFileColse.Enabled))
     End Sub
 End Class
