@@ -40,15 +40,16 @@ Namespace DxVBLib
         End Function
 
         Public Function CreateDeviceFromClipper(ByVal clipper As DirectDrawClipper, ByVal guid As String, ByVal width As Integer, ByVal height As Integer) As Direct3DRMDevice3
-            Return New Direct3DRMDevice3
+            Return New Direct3DRMDevice3 With {.Window = clipper._hwnd}
         End Function
 
         Public Function CreateViewport(ByVal dev As Direct3DRMDevice3, ByVal camera As Direct3DRMFrame3, ByVal x As Integer, ByVal y As Integer, ByVal w As Integer, ByVal h As Integer) As Direct3DRMViewport2
-            Return New Direct3DRMViewport2(camera, x, y, w, h)
+            Return New Direct3DRMViewport2(camera, x, y, w, h) With {.Window = dev.Window}
         End Function
     End Class
 
     Public Class Direct3DRMDevice3
+        Friend Window As Integer
         Private _quality As CONST_D3DRMRENDERQUALITY
         Private _textureQuality As CONST_D3DRMTEXTUREQUALITY
         Private _renderMode As CONST_D3DRMRENDERMODEFLAGS
@@ -70,6 +71,7 @@ Namespace DxVBLib
     End Class
 
     Public Class Direct3DRMViewport2
+        Friend Window As Integer
         Private _camera As Direct3DRMFrame3
         Private _x, _y, _w, _h As Integer
         Private _back As Single = 100
@@ -87,7 +89,12 @@ Namespace DxVBLib
         Public Sub Render(ByVal f As Direct3DRMFrame3)
         End Sub
 
+        ' A window's target is cleared to black, so what is drawn over it each frame stays readable.
         Public Sub Clear(ByVal flags As CONST_D3DRMVIEWPORTCLEARFLAGS)
+            If Window = 0 Or (flags And CONST_D3DRMVIEWPORTCLEARFLAGS.D3DRMCLEAR_TARGET) = 0 Then Exit Sub
+            Using g As System.Drawing.Graphics = System.Windows.Forms.Control.FromHandle(New IntPtr(Window)).CreateGraphics()
+                g.Clear(System.Drawing.Color.Black)
+            End Using
         End Sub
 
         Public Sub SetBack(ByVal back As Single)

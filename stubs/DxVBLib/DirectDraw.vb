@@ -44,7 +44,7 @@ Namespace DxVBLib
     End Class
 
     Public Class DirectDrawClipper
-        Private _hwnd As Integer
+        Friend _hwnd As Integer
 
         Public Sub SetHWnd(ByVal hwnd As Integer)
             _hwnd = hwnd
