@@ -49,8 +49,8 @@ Public Class Beacon
 End Class
 
 ''' <summary>
-''' The route's beacons sorted by Distance, with a cursor: Index is the first beacon not yet passed,
-''' i.e. at or beyond the last location. Moving forward over beacons raises Passed for each.
+''' The route's beacons in order of Distance (as read), with a cursor: Index is the first beacon
+''' not yet passed, i.e. at or beyond the last location. Moving forward over beacons raises Passed for each.
 ''' </summary>
 Public Class BeaconCollection
     Private _beacons As New List(Of Beacon)
@@ -64,12 +64,7 @@ Public Class BeaconCollection
     End Sub
 
     Public Sub Add(ByVal b As Beacon)
-        ' After any beacons at the same distance, so their order stays as read.
-        Dim i As Integer = _beacons.Count
-        Do While i > 0 AndAlso _beacons(i - 1).Distance > b.Distance
-            i -= 1
-        Loop
-        _beacons.Insert(i, b)
+        _beacons.Add(b)
     End Sub
 
     Public Sub SetLocation(ByVal location As Double)

@@ -19,20 +19,16 @@ Public Class BrightnessNode
         _index = 0
     End Sub
 
+    ' Nodes come in order of distance, as the route is read.
     Public Sub Add(ByVal distance As Double, ByVal value As Single)
-        Dim i As Integer = _distance.Count
-        Do While i > 0 AndAlso _distance(i - 1) > distance
-            i -= 1
-        Loop
-        _distance.Insert(i, distance)
-        _value.Insert(i, value / 255)
+        _distance.Add(distance)
+        _value.Add(value / 255)
     End Sub
 
     Public Function GetCurrentValue() As Single
         Dim loc As Double = _vehicleState.Location
         If _distance.Count = 0 OrElse loc < _distance(0) Then Return 1
         ' _index ends on the last node at or before the train.
-        _index = Math.Min(_index, _distance.Count - 1)
         Do While _index > 0 AndAlso _distance(_index) > loc
             _index -= 1
         Loop

@@ -23,10 +23,7 @@ Public Class CAirSusSound
     End Sub
 
     ' Delay of the valve (µs).
-    Public Property Response() As Integer
-        Get
-            Return _response
-        End Get
+    Public WriteOnly Property Response() As Integer
         Set(ByVal value As Integer)
             _response = value
         End Set

@@ -13,10 +13,7 @@ Public Class CDigitalNumber
         MyBase.New(pnl)
     End Sub
 
-    Public Property Interval() As Integer
-        Get
-            Return m_interval
-        End Get
+    Public WriteOnly Property Interval() As Integer
         Set(ByVal Value As Integer)
             m_interval = Value
         End Set

@@ -1,5 +1,3 @@
-Imports DxVBLib
-
 ''' <summary>
 ''' A needle image turning about its origin, which is placed at Location. Angle 0 points up and
 ''' grows clockwise; the value Min gives InitialAngle and Max gives LastAngle. With Omega set the
@@ -22,19 +20,13 @@ Public Class CNeedle
         MyBase.New(pnl)
     End Sub
 
-    Public Property Omega() As Single
-        Get
-            Return m_omega
-        End Get
+    Public WriteOnly Property Omega() As Single
         Set(ByVal Value As Single)
             m_omega = Value
         End Set
     End Property
 
-    Public Property Zeta() As Single
-        Get
-            Return m_zeta
-        End Get
+    Public WriteOnly Property Zeta() As Single
         Set(ByVal Value As Single)
             m_zeta = Value
         End Set

@@ -128,26 +128,19 @@ Public Class COption
     End Sub
 
     ''' <summary>The main form's key-assignment dialog, opened by the Keys button.</summary>
-    Public Property KeyAssign() As CKeyAssign
-        Get
-            Return _keyAssign
-        End Get
+    Public WriteOnly Property KeyAssign() As CKeyAssign
         Set(ByVal Value As CKeyAssign)
             _keyAssign = Value
         End Set
     End Property
 
     ''' <summary>The main form's joystick dialog, opened by the Joystick button.</summary>
-    Public Property JoystickSettings() As Joystick
-        Get
-            Return _joystick
-        End Get
+    Public WriteOnly Property JoystickSettings() As Joystick
         Set(ByVal Value As Joystick)
             _joystick = Value
         End Set
     End Property
 
-    ''' <summary>0 keyboard, 1 joystick (DirectInput), 2 serial desk.</summary>
     Public ReadOnly Property Controller() As Integer
         Get
             Return _controller

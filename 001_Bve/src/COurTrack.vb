@@ -52,19 +52,17 @@ Public Class COurTrack
         _swAngle(block) = CSng(Math.Atan(ratio))
     End Sub
 
-    ' Sets the value from this block on; blocks skipped keep the value before them.
+    ' Sets the value from this block on (blocks come in route order); blocks skipped keep the
+    ' value before them.
     Private Shared Sub setFrom(ByRef a() As Single, ByVal block As Integer, ByVal value As Single)
         Dim n As Integer = a.Length
-        Dim i As Integer
         If block >= n Then
             ReDim Preserve a(block)
-            For i = n To block - 1
+            For i As Integer = n To block - 1
                 a(i) = If(n > 0, a(n - 1), 0)
             Next
         End If
-        For i = Math.Max(block, 0) To a.Length - 1
-            a(i) = value
-        Next
+        a(block) = value
     End Sub
 
     Private Shared Function getAt(ByVal a() As Single, ByVal block As Integer) As Single
@@ -118,7 +116,6 @@ Public Class COurTrack
         Get
             Dim b As Integer = _vehicleState.Block
             If b <= 0 Then Return 0
-            If _compass.Length = 0 Then Initialize()
             Dim n As Integer = _compass.Length - 1
             If b <= n Then Return _compass(b)
             Return _compass(n) + (b - n) * GetAngle(n)

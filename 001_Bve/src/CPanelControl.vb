@@ -71,19 +71,13 @@ Public MustInherit Class CPanelControl
         Return True
     End Function
 
-    Public Property TransparentColor() As Color
-        Get
-            Return m_trColor
-        End Get
+    Public WriteOnly Property TransparentColor() As Color
         Set(ByVal Value As Color)
             m_trColor = Value
         End Set
     End Property
 
-    Public Property Z() As Single
-        Get
-            Return m_z
-        End Get
+    Public WriteOnly Property Z() As Single
         Set(ByVal Value As Single)
             m_z = Value
         End Set

@@ -34,7 +34,6 @@ Public Class CSectionManage
 
     ' Route.Signal(aspect) in km/h.
     Public Sub SetSignalSpeed(ByVal aspect As Integer, ByVal speed As Single)
-        If aspect < 0 Then Return
         Dim n As Integer = _signalSpeed.Length
         If aspect >= n Then
             ReDim Preserve _signalSpeed(aspect)

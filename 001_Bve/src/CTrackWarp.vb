@@ -26,18 +26,16 @@ Public Class CTrackWarp
         ReDim _knots(2, 0)
     End Sub
 
+    ' Blocks come in route order; blocks skipped keep the level before them.
     Public Sub SetAccuracy(ByVal block As Integer, ByVal level As Integer)
         Dim n As Integer = _accuracy.Length
-        Dim i As Integer
         If block >= n Then
             ReDim Preserve _accuracy(block)
-            For i = n To block - 1
+            For i As Integer = n To block - 1
                 _accuracy(i) = If(n > 0, _accuracy(n - 1), DEFAULTACCURACY)
             Next
         End If
-        For i = Math.Max(block, 0) To _accuracy.Length - 1
-            _accuracy(i) = level
-        Next
+        _accuracy(block) = level
     End Sub
 
     Public WriteOnly Property BetweenCarts() As Single
@@ -56,7 +54,7 @@ Public Class CTrackWarp
         Dim b, i, k As Integer
         For b = first To block + 1
             Dim rnd As New Random(b)
-            Dim amp As Single = AMPLITUDE(Math.Min(Math.Max(getAccuracy(b), 0), AMPLITUDE.Length - 1))
+            Dim amp As Single = AMPLITUDE(getAccuracy(b))
             For k = 0 To KNOTS - 1
                 For i = 0 To 2
                     _knots(i, (b - first) * KNOTS + k) = CSng(amp * (rnd.NextDouble() * 2 - 1))
