@@ -93,6 +93,7 @@ Partial Public Class CMainForm
         _doorsL = New CDoors(_envi)
         _doorsR = New CDoors(_envi)
         _cabSounds = New CCabSounds
+        _cabSounds.Clear()
         _passenger = New CPassenger
         _conductor = New CConductor(_envi)
         With _conductor
