@@ -9,9 +9,24 @@ Imports System.Reflection
 Public Module ChildProcess
     Private Const CHILD_VARIABLE As String = "BVE_TEST_CHILD"
 
+    ' The X server resets itself whenever its last client leaves, and the reset drops a connection
+    ' that is still being set up. The programs the tests start come and go one at a time, and each
+    ' connects twice as it starts, so on a busy machine a start could lose its connection to the
+    ' reset that the one before caused. The test process keeps one connection open all along.
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Function XOpenDisplay(ByVal name As IntPtr) As IntPtr
+    End Function
+
+    Private _display As IntPtr
+
+    Public Sub KeepDisplayOpen()
+        If _display = IntPtr.Zero Then _display = XOpenDisplay(IntPtr.Zero)
+    End Sub
+
     ''' <summary>In the test process: runs the calling test in a child and returns True. In the child: returns False.</summary>
     Public Function Spawn(Optional ByVal timeoutSeconds As Integer = 90) As Boolean
         If Environment.GetEnvironmentVariable(CHILD_VARIABLE) = "1" Then Return False
+        KeepDisplayOpen()
         Dim caller As MethodBase = New StackFrame(1).GetMethod()
         Dim info As New ProcessStartInfo("mono", """" & GetType(ChildProcess).Assembly.Location & """ " & caller.DeclaringType.FullName & " " & caller.Name)
         info.UseShellExecute = False

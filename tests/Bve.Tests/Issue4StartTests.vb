@@ -139,6 +139,7 @@ Public Class Issue4StartTests
 
     <Fact>
     Public Sub ASecondStartSaysItHasAlreadyStarted()
+        ChildProcess.KeepDisplayOpen()
         Dim dir As String = Path.GetDirectoryName(GetType(CMainForm).Assembly.Location)
         Dim home As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "bvetest" & Guid.NewGuid().ToString("N"))).FullName
         Dim first As Process = Start(dir, home)
