@@ -9,34 +9,33 @@ Public Class Issue4StartTests
     <Fact>
     Public Sub StartShowsTheDisplayDialogThenTheMainWindow()
         If ChildProcess.Spawn() Then Return
-        ' Each step waits for its window: it returns False while that is not open yet.
-        Dim steps As New Queue(Of Func(Of Boolean))
-        steps.Enqueue(Function()
+        ' Each step waits for its window: OpenForm and FindDialog throw NotYet while it is not open.
+        Dim steps As New Queue(Of Action)
+        steps.Enqueue(Sub()
                           Dim dc As CDisplayConfig = MainFormRunner.OpenForm(Of CDisplayConfig)()
-                          If dc Is Nothing Then Return False
                           Assert.True(dc.radFullscreen.Checked)
                           dc.radWindow.Checked = True
                           dc.btnOk.PerformClick()
-                          Return True
-                      End Function)
-        steps.Enqueue(Function()
-                          If MainFormRunner.FindDialog("Open") Is Nothing Then Return False
-                          CancelOpen(Nothing)
-                          Return True
-                      End Function)
-        steps.Enqueue(Function()
+                      End Sub)
+        steps.Enqueue(Sub() CancelOpen(Nothing))
+        steps.Enqueue(Sub()
                           Dim f As CMainForm = MainFormRunner.OpenForm(Of CMainForm)()
-                          If f Is Nothing OrElse MainFormRunner.FindDialog("Open") IsNot Nothing Then Return False
+                          If MainFormRunner.IsOpen("Open") Then Throw New MainFormRunner.NotYet("Open is still open")
                           Assert.Equal(vbLf, MainFormRunner.Overlay(f))
                           MainFormRunner.ClickMenuLater(f, f.mnuExit)
-                          Return True
-                      End Function)
+                      End Sub)
+        Dim deadline As Date = Date.Now.AddSeconds(MainFormRunner.WAIT_SECONDS)
         Dim timer As New Timer
         timer.Interval = 300
         Dim failure As Exception = Nothing
         AddHandler timer.Tick, Sub()
                                    Try
-                                       If steps.Count > 0 AndAlso steps.Peek()() Then steps.Dequeue()
+                                       If steps.Count > 0 Then
+                                           steps.Peek()()
+                                           steps.Dequeue()
+                                           deadline = Date.Now.AddSeconds(MainFormRunner.WAIT_SECONDS)
+                                       End If
+                                   Catch ex As MainFormRunner.NotYet When Date.Now < deadline
                                    Catch ex As Exception
                                        failure = ex
                                        steps.Clear()
@@ -59,7 +58,7 @@ Public Class Issue4StartTests
         MainFormRunner.Run("",
             AddressOf CancelOpen,
             Sub(f)
-                Assert.Null(MainFormRunner.FindDialog("Open"))
+                Assert.False(MainFormRunner.IsOpen("Open"))
                 Assert.True(f.Visible)
                 Assert.Equal(vbLf, MainFormRunner.Overlay(f))
                 Dim shown As New List(Of String)
@@ -126,7 +125,7 @@ Public Class Issue4StartTests
             Sub(f) MainFormRunner.ClickMenuLater(f, f.mnuAbout),
             Sub(f) MainFormRunner.ClickButton(MainFormRunner.OpenForm(Of CAboutForm)(), "OK"),
             Sub(f)
-                Assert.Null(MainFormRunner.OpenForm(Of CAboutForm)())
+                Assert.False(MainFormRunner.IsOpen("About " & Application.ProductName))
                 MainFormRunner.ClickMenuLater(f, f.mnuExit)
             End Sub,
             Sub(f) MainFormRunner.ClickButton(MainFormRunner.FindDialog(CMainForm.APPTITLE), "No"),

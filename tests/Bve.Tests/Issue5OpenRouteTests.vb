@@ -29,9 +29,7 @@ Public Class Issue5OpenRouteTests
     End Function
 
     Private Shared Function Log() As CErrorForm
-        Dim d As CErrorForm = MainFormRunner.OpenForm(Of CErrorForm)()
-        Assert.NotNull(d)
-        Return d
+        Return MainFormRunner.OpenForm(Of CErrorForm)()
     End Function
 
     Private Shared Sub AssertNoRouteIsOpen(ByVal f As CMainForm)
@@ -173,9 +171,11 @@ Public Class Issue5OpenRouteTests
         Dim strokes As New List(Of Keys)(Enumerable.Repeat(CType(ka(CKeyAssign.EKeyIndex.b_r), Keys), 10))
         strokes.AddRange(Enumerable.Repeat(CType(ka(CKeyAssign.EKeyIndex.p_p), Keys), 5))
         strokes.Add(Keys.F8)
-        Dim steps As New List(Of Action(Of CMainForm)) From {Sub(f) MainFormRunner.KeyDown(f, strokes.ToArray())}
-        steps.AddRange(MainFormRunner.RepeatStep(10, Sub(f) Assert.True(f.mnuFileColse.Enabled)))
-        steps.AddRange({ShowLocation(), AssertLocation(900, 0.5)})
-        MainFormRunner.Run(MainFormRunner.Route("issue5_overrun.csv"), steps.ToArray())
+        ' The train leaves at 10:00:30 and is at the route's end within two minutes: the clock shows while the route stays open.
+        MainFormRunner.Run(MainFormRunner.Route("issue5_overrun.csv"),
+            Sub(f) MainFormRunner.KeyDown(f, strokes.ToArray()),
+            MainFormRunner.WaitFor(Sub(f) Assert.True(String.CompareOrdinal(Regex.Match(MainFormRunner.Overlay(f), "\d\d:\d\d:\d\d").Value, "10:03:00") >= 0, MainFormRunner.Overlay(f))),
+            Sub(f) Assert.True(f.mnuFileColse.Enabled),
+            ShowLocation(), AssertLocation(900, 0.5))
     End Sub
 End Class

@@ -11,29 +11,34 @@ Public Class Issue6TrainTests
         Return CInt(Text.RegularExpressions.Regex.Match(MainFormRunner.Overlay(form), "(\d+) km/h").Groups(1).Value)
     End Function
 
-    Private Shared Function AtsTrace() As Func(Of String())
-        Dim path As String = IO.Path.Combine(Environment.GetEnvironmentVariable("HOME"), "ats.txt")
-        Environment.SetEnvironmentVariable("BVE_ATS_TRACE", path)
-        Return Function() IO.File.ReadAllLines(path)
-    End Function
-
+    ' F8 runs the simulation so fast (minutes of it between two steps) that it is kept to waits in
+    ' which the train stands: the doors closing at the departure time, and the train held by its brake.
     <Fact>
     Public Sub PowerDrivesBrakeStopsNeutralStays()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.SetDevelopmentMode()
+        Dim ats As Func(Of String()) = MainFormRunner.AtsTrace()
         Dim v As Integer
         MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.F8),
+            MainFormRunner.WaitFor(Sub(f) Assert.Equal("DoorClose", MainFormRunner.LastDoorLine(ats))),
             Sub(f) MainFormRunner.PressKeys(f, Keys.F8),
             Sub(f) MainFormRunner.PressKeyRepeatedly(f, Keys.Oemcomma, 9),
             Sub(f) MainFormRunner.PressKeys(f, Keys.F),
             Sub(f) MainFormRunner.PressKeyRepeatedly(f, Keys.Z, 4),
             Sub(f) Assert.Contains("F  P4  N", MainFormRunner.Overlay(f)),
-            Sub(f) v = Speed(f),
-            Sub(f) Assert.True(Speed(f) > v AndAlso v > 0, MainFormRunner.Overlay(f)),
+            MainFormRunner.WaitFor(Sub(f)
+                                       v = Speed(f)
+                                       Assert.True(v > 0, MainFormRunner.Overlay(f))
+                                   End Sub),
+            MainFormRunner.WaitFor(Sub(f) Assert.True(Speed(f) > v, MainFormRunner.Overlay(f))),
             Sub(f) MainFormRunner.PressKeyRepeatedly(f, Keys.A, 4),
-            Sub(f) MainFormRunner.PressKeyRepeatedly(f, Keys.OemPeriod, 7),
+            Sub(f)
+                MainFormRunner.PressKeyRepeatedly(f, Keys.OemPeriod, 7)
+                MainFormRunner.PressKeys(f, Keys.F8)
+            End Sub,
             Sub(f) Assert.Contains("F  N  B7", MainFormRunner.Overlay(f)),
-            Sub(f) Assert.Equal(0, Speed(f)),
+            MainFormRunner.WaitFor(Sub(f) Assert.Equal(0, Speed(f))),
             Sub(f) MainFormRunner.PressKeys(f, Keys.N),
             Sub(f) MainFormRunner.PressKeyRepeatedly(f, Keys.Oemcomma, 8),
             Sub(f) MainFormRunner.PressKeyRepeatedly(f, Keys.Z, 4),
@@ -44,7 +49,7 @@ Public Class Issue6TrainTests
     <Fact>
     Public Sub TrainFolderOpensAndItsMistakeIsLogged()
         If ChildProcess.Spawn() Then Return
-        Dim ats As Func(Of String()) = AtsTrace()
+        Dim ats As Func(Of String()) = MainFormRunner.AtsTrace()
         MainFormRunner.Run(MainFormRunner.Route("issue6.csv"),
             Sub(f)
                 Dim log As CErrorForm = MainFormRunner.OpenForm(Of CErrorForm)()
@@ -62,7 +67,7 @@ Public Class Issue6TrainTests
     Public Sub AtsKeysHornsSignalsAndBeaconsReachThePlugin()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.SetDevelopmentMode()
-        Dim ats As Func(Of String()) = AtsTrace()
+        Dim ats As Func(Of String()) = MainFormRunner.AtsTrace()
         Dim signals As Integer
         MainFormRunner.Run(MainFormRunner.Route("sample.csv"),
             Sub(f)
@@ -78,37 +83,38 @@ Public Class Issue6TrainTests
                 MainFormRunner.PressKeyRepeatedly(f, Keys.Z, 4)
             End Sub,
             Sub(f) MainFormRunner.PressKeys(f, Keys.Oemcomma),
-            Sub(f)
-                Assert.Contains(ats(), Function(l) l.StartsWith("SetBeaconData 0 "))
-                Assert.True(ats().Count(Function(l) l.StartsWith("SetSignal")) > signals)
-            End Sub)
+            MainFormRunner.WaitFor(Sub(f)
+                                       Assert.Contains(ats(), Function(l) l.StartsWith("SetBeaconData 0 "))
+                                       Assert.True(ats().Count(Function(l) l.StartsWith("SetSignal")) > signals)
+                                   End Sub))
     End Sub
 
     <Fact>
     Public Sub StopInTheWindowOpensTheStationSideDoors()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.SetDevelopmentMode()
-        Dim ats As Func(Of String()) = AtsTrace()
-        Dim doors As Func(Of String) = Function() ats().Last(Function(l) l.StartsWith("Door"))
+        Dim ats As Func(Of String()) = MainFormRunner.AtsTrace()
+        ' The window starts 20 m ahead: from 20 km/h the train stops past it.
         MainFormRunner.Run(MainFormRunner.Route("issue6.csv"),
             Sub(f) MainFormRunner.OpenForm(Of CErrorForm)().btnOk.PerformClick(),
             Sub(f) MainFormRunner.PressKeys(f, Keys.F8),
-            Sub(f) Return,
-            Sub(f) Assert.Equal("DoorClose", doors()),
+            MainFormRunner.WaitFor(Sub(f) Assert.Equal("DoorClose", MainFormRunner.LastDoorLine(ats))),
             Sub(f)
+                MainFormRunner.PressKeys(f, Keys.F8)
                 MainFormRunner.PressKeyRepeatedly(f, Keys.Oemcomma, 9)
                 MainFormRunner.PressKeys(f, Keys.F)
                 MainFormRunner.PressKeyRepeatedly(f, Keys.Z, 4)
             End Sub,
+            MainFormRunner.WaitFor(Sub(f) Assert.True(Speed(f) >= 20, MainFormRunner.Overlay(f))),
             Sub(f)
                 MainFormRunner.PressKeyRepeatedly(f, Keys.A, 4)
                 MainFormRunner.PressKeys(f, Keys.OemQuestion)
             End Sub,
-            Sub(f) Assert.Equal(0, Speed(f)),
-            Sub(f)
-                Assert.Equal("DoorOpen", doors())
-                Assert.NotEqual(0, CType(Field(f, "_doorsL"), CDoors).NumOfOpen)
-                Assert.Equal(0, CType(Field(f, "_doorsR"), CDoors).NumOfOpen)
-            End Sub)
+            MainFormRunner.WaitFor(Sub(f) Assert.Equal(0, Speed(f))),
+            MainFormRunner.WaitFor(Sub(f)
+                                       Assert.Equal("DoorOpen", MainFormRunner.LastDoorLine(ats))
+                                       Assert.NotEqual(0, CType(Field(f, "_doorsL"), CDoors).NumOfOpen)
+                                       Assert.Equal(0, CType(Field(f, "_doorsR"), CDoors).NumOfOpen)
+                                   End Sub))
     End Sub
 End Class

@@ -18,11 +18,8 @@ Public Class Issue7DriverTextsTests
             Sub(f) MainFormRunner.PressKeys(f, Keys.Oemcomma), shows("F  N  B7"),
             Sub(f) MainFormRunner.PressKeys(f, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Oemcomma, Keys.Z, Keys.Z, Keys.F8),
             shows("F  P2  N")}
-        steps.AddRange(MainFormRunner.WaitSteps(5))
-        steps.Add(Sub(f)
-                      Assert.True(Number(f, "(\d+) km/h") > 0)
-                      MainFormRunner.PressKeys(f, Keys.I)
-                  End Sub)
+        steps.Add(MainFormRunner.WaitFor(Sub(f) Assert.True(Number(f, "(\d+) km/h") > 0)))
+        steps.Add(Sub(f) MainFormRunner.PressKeys(f, Keys.I))
         steps.Add(Sub(f)
                       Assert.Matches("^(.*\n)?F  P2  N\n$", MainFormRunner.Overlay(f))
                       Assert.DoesNotContain("km/h", MainFormRunner.Overlay(f))
@@ -47,23 +44,26 @@ Public Class Issue7DriverTextsTests
                 MainFormRunner.PressKeys(f, Keys.Z)
             End Sub,
             Sub(f) MainFormRunner.PressKeys(f, Keys.A),
-            Sub(f)
-                Assert.StartsWith(ADVICE, MainFormRunner.Overlay(f))
-                MainFormRunner.PressKeys(f, Keys.F8)
-            End Sub,
-            Sub(f) Assert.DoesNotContain(ADVICE, MainFormRunner.Overlay(f)))
+            MainFormRunner.WaitFor(Sub(f) Assert.StartsWith(ADVICE, MainFormRunner.Overlay(f))),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.F8),
+            MainFormRunner.WaitFor(Sub(f) Assert.DoesNotContain(ADVICE, MainFormRunner.Overlay(f))))
     End Sub
 
     <Fact>
     Public Sub StopShowsItsScore()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.SetDevelopmentMode()
+        Dim ats As Func(Of String()) = MainFormRunner.AtsTrace()
         Dim score As String = ""
-        Dim steps As New List(Of Action(Of CMainForm)) From {
-            Sub(f) MainFormRunner.PressKeys(f, Keys.F6, Keys.F8), Sub(f) MainFormRunner.PressKeys(f, Keys.F8),
-            Sub(f) MainFormRunner.PressKeys(f, Keys.Shift Or Keys.F7, Keys.Shift Or Keys.F7, Keys.OemQuestion)}
-        steps.AddRange(MainFormRunner.RepeatStep(70, Sub(f) If score = "" Then score = Regex.Match(MainFormRunner.Overlay(f), "Stop position.*").Value))
-        MainFormRunner.Run(MainFormRunner.Route("issue7.csv"), steps.ToArray())
+        MainFormRunner.Run(MainFormRunner.Route("issue7.csv"),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.F6, Keys.F8),
+            MainFormRunner.WaitFor(Sub(f) Assert.Equal("DoorClose", MainFormRunner.LastDoorLine(ats))),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.F8),
+            Sub(f) MainFormRunner.PressKeys(f, Keys.Shift Or Keys.F7, Keys.Shift Or Keys.F7, Keys.OemQuestion),
+            MainFormRunner.WaitFor(Sub(f)
+                                       score = Regex.Match(MainFormRunner.Overlay(f), "Stop position.*").Value
+                                       Assert.NotEqual("", score)
+                                   End Sub))
         Assert.Matches("^Stop position: -19\d\.\d\d m   Delay: [+-]?\d+ s$", score)
     End Sub
 

@@ -19,9 +19,9 @@ Public Class Issue8DialogTests
         MainFormRunner.Run(route,
             Sub(f) MainFormRunner.ClickMenuLater(f, f.mnuOption),
             Sub(f) MainFormRunner.ClickButtonLater(f, MainFormRunner.OpenForm(Of COption)(), "Keys..."),
-            Sub(f) MainFormRunner.RunLater(f, Sub() MainFormRunner.OpenForm(Of CKeyAssign)().btnPp.PerformClick()),
+            Sub(f) MainFormRunner.ClickLater(f, MainFormRunner.OpenForm(Of CKeyAssign)().btnPp),
             Sub(f) GetType(InputForm).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainFormRunner.OpenForm(Of InputForm)(), New Object() {New Message(), Keys.W}),
-            Sub(f) MainFormRunner.RunLater(f, Sub() MainFormRunner.OpenForm(Of CKeyAssign)().btnExport.PerformClick()),
+            Sub(f) MainFormRunner.ClickLater(f, MainFormRunner.OpenForm(Of CKeyAssign)().btnExport),
             Sub(f)
                 Dim box As CInputBox = MainFormRunner.OpenForm(Of CInputBox)()
                 MainFormRunner.FindControl(box, "").Text = "issue8"
@@ -33,9 +33,9 @@ Public Class Issue8DialogTests
                 Assert.Equal("Z", ka.btnPp.Text)
                 ka.cbProfile.SelectedItem = "issue8"
                 Assert.Equal("W", ka.btnPp.Text)
-                MainFormRunner.RunLater(f, Sub() ka.btnDelete.PerformClick())
+                MainFormRunner.ClickLater(f, ka.btnDelete)
             End Sub,
-            Sub(f) MainFormRunner.ClickButton(Application.OpenForms(Application.OpenForms.Count - 1), "Yes"),
+            Sub(f) MainFormRunner.ClickButton(MainFormRunner.FindDialog("Delete"), "Yes"),
             Sub(f)
                 Assert.False(File.Exists(profile))
                 MainFormRunner.OpenForm(Of CKeyAssign)().btnOk.PerformClick()
@@ -67,9 +67,9 @@ Public Class Issue8DialogTests
                 j.btnOk.PerformClick()
             End Sub,
             Sub(f) MainFormRunner.ClickButton(MainFormRunner.OpenForm(Of COption)(), "OK"),
-            Sub(f) Assert.Contains("F  P4  N", MainFormRunner.Overlay(f)))
+            MainFormRunner.WaitFor(Sub(f) Assert.Contains("F  P4  N", MainFormRunner.Overlay(f))))
         Environment.SetEnvironmentVariable("BVE_JOYSTICK_AXES", "32767,32767,32767,65535,32767,0")
-        MainFormRunner.Run(route, Sub(f) Assert.Contains("B  N  EB", MainFormRunner.Overlay(f)))
+        MainFormRunner.Run(route, MainFormRunner.WaitFor(Sub(f) Assert.Contains("B  N  EB", MainFormRunner.Overlay(f))))
     End Sub
 
     <Fact>
@@ -102,7 +102,7 @@ Public Class Issue8DialogTests
                         desktop.Write(b, 0, b.Length)
                         desktop.Flush()
                     End Sub,
-                    Sub(f) Assert.Contains("B  P3  N", MainFormRunner.Overlay(f)))
+                    MainFormRunner.WaitFor(Sub(f) Assert.Contains("B  P3  N", MainFormRunner.Overlay(f))))
             End Using
         Finally
             socat.Kill()

@@ -20,20 +20,50 @@ Public Class MainFormRunner
         CD3dForm.Dx7 = New DxVBLib.DirectX7Class
     End Sub
 
+    ''' <summary>How long a step may wait for its state: the simulation's pace changes from one machine and run to the next.</summary>
+    Public Const WAIT_SECONDS As Integer = 30
+
+    ''' <summary>Thrown by a step whose state has not come yet: the runner calls that step again on its next tick.</summary>
+    Public Class NotYet
+        Inherits Exception
+
+        Public Sub New(ByVal reason As String, Optional ByVal inner As Exception = Nothing)
+            MyBase.New(reason, inner)
+        End Sub
+    End Class
+
+    ''' <summary>A step that waits, for up to WAIT_SECONDS, until the check passes. The check changes nothing.</summary>
+    Public Shared Function WaitFor(ByVal check As Action(Of CMainForm)) As Action(Of CMainForm)
+        Return Sub(f)
+                   Try
+                       check(f)
+                   Catch ex As Exception
+                       Throw New NotYet(ex.Message, ex)
+                   End Try
+               End Sub
+    End Function
+
     Public Shared Sub Run(ByVal routePath As String, ByVal ParamArray steps() As Action(Of CMainForm))
         Start()
         Dim form As New CMainForm
         form.RoutePath = routePath
         Dim failure As Exception = Nothing
         Dim i As Integer = 0
+        Dim deadline As Date = Date.Now.AddSeconds(WAIT_SECONDS)
         Dim timer As New Timer
         timer.Interval = 200
         AddHandler timer.Tick, Sub()
                                    timer.Stop()
                                    Try
                                        If i < steps.Length Then
-                                           steps(i)(form)
+                                           Try
+                                               steps(i)(form)
+                                           Catch ex As NotYet When Date.Now < deadline
+                                               timer.Start()
+                                               Return
+                                           End Try
                                            i += 1
+                                           deadline = Date.Now.AddSeconds(WAIT_SECONDS)
                                            timer.Start()
                                            Return
                                        End If
@@ -63,6 +93,18 @@ Public Class MainFormRunner
             End If
         Next
         Return s
+    End Function
+
+    ''' <summary>Has the ATS stand-in write each call it receives to a file in the child's home; returns that file's lines as they are when called.</summary>
+    Public Shared Function AtsTrace() As Func(Of String())
+        Dim path As String = IO.Path.Combine(Environment.GetEnvironmentVariable("HOME"), "ats.txt")
+        Environment.SetEnvironmentVariable("BVE_ATS_TRACE", path)
+        Return Function() IO.File.ReadAllLines(path)
+    End Function
+
+    ''' <summary>The last door line, DoorOpen or DoorClose, in an ATS trace.</summary>
+    Public Shared Function LastDoorLine(ByVal ats As Func(Of String())) As String
+        Return ats().Last(Function(l) l.StartsWith("Door"))
     End Function
 
     Public Shared Sub SetDevelopmentMode()
@@ -99,14 +141,6 @@ Public Class MainFormRunner
         PressKeys(form, Enumerable.Repeat(key, times).ToArray())
     End Sub
 
-    Public Shared Function RepeatStep(ByVal times As Integer, ByVal stepToRepeat As Action(Of CMainForm)) As Action(Of CMainForm)()
-        Return Enumerable.Repeat(stepToRepeat, times).ToArray()
-    End Function
-
-    Public Shared Function WaitSteps(ByVal times As Integer) As Action(Of CMainForm)()
-        Return RepeatStep(times, Sub(f) Return)
-    End Function
-
     ''' <summary>A click that opens a modal dialog returns only when the dialog closes, so it is queued.</summary>
     Public Shared Sub RunLater(ByVal form As Control, ByVal action As Action)
         form.BeginInvoke(action)
@@ -116,18 +150,32 @@ Public Class MainFormRunner
         RunLater(form, Sub() item.PerformClick())
     End Sub
 
+    Public Shared Sub ClickLater(ByVal form As Control, ByVal button As Button)
+        RunLater(form, Sub() button.PerformClick())
+    End Sub
+
     Public Shared Sub ClickButtonLater(ByVal form As Control, ByVal parent As Control, ByVal text As String)
         RunLater(form, Sub() ClickButton(parent, text))
     End Sub
 
-    ''' <summary>The visible open form of type T, or Nothing.</summary>
+    ''' <summary>The visible open form of type T. A step that asks for one that is not open yet waits for it.</summary>
     Public Shared Function OpenForm(Of T As Form)() As T
-        Return Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+        Return Shown(Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible), GetType(T).Name)
     End Function
 
-    ''' <summary>The open-file dialog and message boxes are the runtime's own forms: found by their title.</summary>
+    ''' <summary>The open-file dialog and message boxes are the runtime's own forms: found by their title, and waited for.</summary>
     Public Shared Function FindDialog(ByVal title As String) As Form
-        Return Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Text = title AndAlso f.Visible)
+        Return Shown(Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Text = title AndAlso f.Visible), title)
+    End Function
+
+    Private Shared Function Shown(Of T As Form)(ByVal form As T, ByVal name As String) As T
+        If form Is Nothing Then Throw New NotYet(name & " is not open")
+        Return form
+    End Function
+
+    ''' <summary>Whether a visible form has this title, without waiting.</summary>
+    Public Shared Function IsOpen(ByVal title As String) As Boolean
+        Return Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Text = title AndAlso f.Visible)
     End Function
 
     Public Shared Function FindControl(ByVal parent As Control, ByVal text As String) As Control
