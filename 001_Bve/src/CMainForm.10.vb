@@ -15,6 +15,13 @@ Partial Public Class CMainForm
         Dim sections As Integer
         Dim real = Function(str As String, dflt As Single) param(str, dflt, Single.MinValue, Single.MaxValue)
         Dim index = Function(str As String) param(str, 0, 0, Integer.MaxValue)
+        ' closeDoc clears the log after a refusal, so it is shown here.
+        Dim refuse = Function(reason As String)
+                         m_LogForm.Add(routeFile, 0, reason)
+                         m_LogForm.TopMost = m_Fullscreen
+                         m_LogForm.ShowDialog()
+                         Return False
+                     End Function
 
         trackGauge = 1.067F
         StartTerm = 0
@@ -69,7 +76,12 @@ Partial Public Class CMainForm
             pl(k) = New List(Of Pole_Type)({New Pole_Type With {.Dst = S}})
         Next
 
-        Dim reader As New StreamReader(routeFile, System.Text.Encoding.GetEncoding(932), True)
+        Dim reader As StreamReader
+        Try
+            reader = New StreamReader(routeFile, System.Text.Encoding.GetEncoding(932), True)
+        Catch ex As Exception
+            Return refuse(ex.Message)
+        End Try
         Dim line As String = reader.ReadLine()
         Dim lineNo As Integer = 1
         Do While line IsNot Nothing
@@ -347,16 +359,8 @@ Partial Public Class CMainForm
             refusal = "Train.Folder is not specified."
         ElseIf Terminal = 0 Then
             refusal = "No station is specified."
-        ElseIf Not Directory.Exists(m_TrainPath) Then
-            refusal = String.Format("{0}: {1}", New DirectoryNotFoundException().Message, m_TrainPath)
         End If
-        If refusal IsNot Nothing Then
-            ' closeDoc clears the log after a refusal, so it is shown here.
-            m_LogForm.Add(routeFile, 0, refusal)
-            m_LogForm.TopMost = m_Fullscreen
-            m_LogForm.ShowDialog()
-            Return False
-        End If
+        If refusal IsNot Nothing Then Return refuse(refusal)
 
         ' 末尾の番兵の位置（到達できる最後のブロックより先）
         Dim last As Integer = CInt(pos)

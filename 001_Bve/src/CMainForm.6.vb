@@ -165,6 +165,7 @@ Partial Public Class CMainForm
 		End If
 
 		If Not loadRollingstock() Then
+			MessageBox.Show(CStr(lbErrors.Items(DialogTexts.TrainNotFound)), APPTITLE, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			closeDoc()
 			Return False
 		End If
