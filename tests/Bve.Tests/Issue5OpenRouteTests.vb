@@ -130,14 +130,29 @@ Public Class Issue5OpenRouteTests
     End Sub
 
     <Fact>
-    Public Sub ARouteWhoseTrainFolderIsMissingIsRefused()
+    Public Sub ARouteWhoseTrainFolderIsMissingSaysTheTrainCouldNotBeFound()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.Run(MainFormRunner.Route("notrain.csv"),
             Sub(f)
-                Assert.Contains("train\missing", Log().txtLog.Text)
-                Log().btnOk.PerformClick()
+                Dim box As Form = MainFormRunner.FindDialog(CMainForm.APPTITLE)
+                Assert.Equal("The train could not be found.", MainFormRunner.MessageText(box))
+                MainFormRunner.ClickButton(box, "OK")
             End Sub,
             AddressOf AssertNoRouteIsOpen)
+    End Sub
+
+    <Fact>
+    Public Sub AMissingRouteFileIsRefusedAndTheWindowWaits()
+        If ChildProcess.Spawn() Then Return
+        MainFormRunner.Run(MainFormRunner.Route("nowhere\missing.csv"),
+            Sub(f)
+                Assert.Contains("missing.csv", Log().txtLog.Text)
+                Log().btnCancel.PerformClick()
+            End Sub,
+            Sub(f)
+                AssertNoRouteIsOpen(f)
+                Assert.True(f.Visible)
+            End Sub)
     End Sub
 
     <Fact>

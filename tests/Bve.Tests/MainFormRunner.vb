@@ -178,6 +178,11 @@ Public Class MainFormRunner
         Return Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Text = title AndAlso f.Visible)
     End Function
 
+    ''' <summary>A message box's text: Mono's message box form draws it from its msgbox_text field.</summary>
+    Public Shared Function MessageText(ByVal box As Form) As String
+        Return CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+    End Function
+
     Public Shared Function FindControl(ByVal parent As Control, ByVal text As String) As Control
         For Each c As Control In parent.Controls
             If c.Text = text Then Return c
