@@ -11,8 +11,9 @@ Public Class Issue6TrainTests
         Return CInt(Text.RegularExpressions.Regex.Match(MainFormRunner.Overlay(form), "(\d+) km/h").Groups(1).Value)
     End Function
 
-    ' F8 runs the simulation so fast (minutes of it between two steps) that it is kept to waits in
-    ' which the train stands: the doors closing at the departure time, and the train held by its brake.
+    ' F8 runs the simulation so fast (minutes of it between two steps) that this test and
+    ' StopInTheWindowOpensTheStationSideDoors use it only while the train stands: for the doors closing
+    ' at the departure time, and for the train held by its brake.
     <Fact>
     Public Sub PowerDrivesBrakeStopsNeutralStays()
         If ChildProcess.Spawn() Then Return
