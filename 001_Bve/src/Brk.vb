@@ -18,8 +18,7 @@ Public Class CHistory
 
     Public Function GetNotchB() As Integer 'ブレーキ力を計算するためのノッチ段数を返す
         ' Reads the slot written _delayB frames ago; with _delayC 10, _delayB 3 and _index 4
-        ' it reads slot 1. The index stays in range only while _delayB is not larger than
-        ' _delayC.
+        ' it reads slot 1. limitC keeps _delayB within _delayC, so the index stays in range.
         Return _his((_index + _delayC - _delayB) Mod _delayC)
     End Function
 
@@ -41,7 +40,7 @@ Public Class CHistory
         limitC()
     End Sub
     Private Sub limitC()
-        _delayC = Math.Min(_delayC, _delayC)
+        _delayB = Math.Min(_delayB, _delayC)
     End Sub
 
     Public Sub Clear()
@@ -180,7 +179,7 @@ Public Class CLineBreaker
             _circuit = ECircuit.Open
         End If
         If _circuit <> dc Then
-            RaiseEvent Change(ECircuit.Power)
+            RaiseEvent Change(dc)
         End If
     End Sub
 

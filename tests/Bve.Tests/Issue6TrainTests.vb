@@ -47,6 +47,32 @@ Public Class Issue6TrainTests
             Sub(f) Assert.Equal(0, Speed(f)))
     End Sub
 
+    ' The breaker's handler plays the breaker-off sound only when the circuit it left was closed.
+    <Fact>
+    Public Sub TheLineBreakerTellsTheCircuitItLeftAndCutsOffAfterItsHistory()
+        Dim mascon As New CMascon
+        mascon.MaxBrake = 8
+        mascon.Initialize(1, 0)
+        mascon.Power = 1
+        mascon.DirectCom()
+        Dim breaker As New CLineBreaker(mascon)
+        Dim left As New List(Of CLineBreaker.ECircuit)
+        AddHandler breaker.Change, Sub(bef) left.Add(bef)
+        breaker.PowerHis.SetDelayC(2)
+        breaker.PowerHis.SetDelayB(30)
+        breaker.BrakeHis.SetDelayC(1)
+        breaker.BrakeHis.SetDelayB(1)
+        breaker.Initialize()
+        breaker.Run(1)
+        mascon.Power = 0
+        mascon.DirectCom()
+        breaker.Run(1)
+        Assert.Equal(CLineBreaker.ECircuit.Power, breaker.Circuit)
+        breaker.Run(1)
+        Assert.Equal(CLineBreaker.ECircuit.Open, breaker.Circuit)
+        Assert.Equal(New CLineBreaker.ECircuit() {CLineBreaker.ECircuit.Open, CLineBreaker.ECircuit.Power}, left.ToArray())
+    End Sub
+
     <Fact>
     Public Sub TrainFolderOpensAndItsMistakeIsLogged()
         If ChildProcess.Spawn() Then Return
