@@ -12,8 +12,9 @@ Public Class BracketFinder
         Return findBracket(string1, start, dummy)
     End Function
     Public Shared Function findBracket(ByVal string1 As String, ByVal start As Integer, ByRef indexOfFirst As Integer) As Integer
-        Dim inx As Integer = start
+        Dim inx As Integer = string1.IndexOf("("c, start)
         Dim count As Integer = 0
+        If inx = -1 Then Return inx
         Do
             inx = string1.IndexOfAny(anyOf, inx)
             If inx = -1 Then Return inx

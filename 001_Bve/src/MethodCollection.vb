@@ -11,6 +11,7 @@ Public Class MethodCollection
     ''' </summary>
     Public Function Parse(ByVal sel As String) As Integer
         Dim mtd As MethodString
+        sel = sel.TrimEnd
         While True
             Dim inx As Integer = sel.IndexOfAny(anyOf)
             mtd = New MethodString(var)

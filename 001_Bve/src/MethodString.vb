@@ -119,6 +119,7 @@ Public Class VariableReplacer
                         inx = dl + 1
                 End Select
             Else
+                s &= str.Substring(inx, dl + 1 - inx)
                 inx = dl + 1
             End If
         Loop Until inx >= str.Length

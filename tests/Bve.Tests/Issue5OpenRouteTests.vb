@@ -114,6 +114,18 @@ Public Class Issue5OpenRouteTests
     End Sub
 
     <Fact>
+    Public Sub StatementsKeepTheirTextWhateverSpacesDollarsAndBracketsTheyHold()
+        Dim variable As New VariableReplacer
+        variable.Variable(1) = "x"
+        Dim mc As New MethodCollection(variable)
+        mc.Parse("Track.Sta(1) ")
+        Assert.Equal({"track", "sta"}, mc.Cast(Of MethodString).Select(Function(m) m.Method))
+        Assert.Equal("1", mc(1).Params(0))
+        Assert.Equal("Cost$5 $", variable.Replace("Cost$5 $"))
+        Assert.Equal("A$) x", variable.Replace("A$) $Sub(1)"))
+    End Sub
+
+    <Fact>
     Public Sub MistakesAreLoggedIgnoreGoesOnAbortUnloads()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.Run(MainFormRunner.Route("mistakes.csv"),
