@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Holds every cab sound in _col, indexed by ESound. A Nothing slot means that sound is not
-''' configured, and each player method skips it. _col itself is Nothing until LoadFromFile passes
-''' the version check, and again after Clear; only Suspend and Restore allow for that.
+''' configured, and each player method skips it. _col itself is Nothing until LoadFromFile runs,
+''' and again after Clear; only Suspend and Restore allow for that.
 ''' </summary>
 Public Class CCabSounds
 
@@ -510,6 +510,9 @@ Public Class CCabSounds
         Dim x As String
         Dim rd As IO.StreamReader
 
+        ' Sizes _col to slots 0-333 and drops every sound from an earlier load, so a list that is
+        ' refused leaves no sounds.
+        ReDim _col(ESound.Conductor)
         Try
             rd = New IO.StreamReader(filename)
         Catch ex As Exception
@@ -522,7 +525,7 @@ Public Class CCabSounds
 
         Dim l As Integer
 
-        s = Parse.Parse.InStatment(rd.ReadLine).ToLower
+        s = Parse.Parse.InStatment(If(rd.ReadLine, "")).ToLower
         Parse.Parse.SplitStatment(s, x, s, " ")
         ' Only "version 1.0" passes, in any letter case; any other first line, including another
         ' version number, loads nothing.
@@ -533,8 +536,6 @@ Public Class CCabSounds
             rd.Close()
             Return exs
         End If
-        ' Sizes _col to slots 0-333 and drops every sound from an earlier load.
-        ReDim _col(ESound.Conductor)
         l = 2
 
         Dim section As String
@@ -553,9 +554,8 @@ Public Class CCabSounds
                 Parse.Parse.SplitStatment(s, key, value)
                 ' Values are file names relative to _directory.
                 fn = _directory & value
-                ' A failure in any entry is dropped without adding to exs, and the slot stays as
-                ' it was. This covers a non-numeric key, a slot beyond 333, or a wave that will
-                ' not load.
+                ' A failure in any entry is added to exs, and the slot stays as it was. This
+                ' covers a non-numeric key, a slot beyond 333, or a wave that will not load.
                 Try
                     Select Case section
                         Case "[flange]"
@@ -713,6 +713,7 @@ Public Class CCabSounds
                             exs.Add(New BveException(filename, l, String.Format("Syntax error: {0}", section)))
                     End Select
                 Catch ex As Exception
+                    exs.Add(New BveException(filename, l, String.Format("{0}: {1}", ex.Message, fn)))
                 End Try
             End If
             l += 1

@@ -352,7 +352,8 @@ Partial Public Class CMainForm
 	Private Function readPanel() As Boolean
 		Dim cfgFile As String = m_TrainPath + "panel2.cfg"
 		' panel2.cfg is preferred; an old panel.cfg is upgraded into the temp directory and that
-		' copy is loaded. With neither file the error is logged and False is returned.
+		' copy is loaded. With neither file, or a file whose format is refused, the error is logged
+		' and False is returned.
 		If Not File.Exists(cfgFile) Then
 			Dim errFile As String = m_TrainPath + "panel.cfg"
 			If Not File.Exists(errFile) Then
@@ -381,6 +382,7 @@ Partial Public Class CMainForm
 
 		'新形式の               Direct3D が使える場合
 		m_LogForm.Add(m_Panel.LoadFromFile(cfgFile))
+		If m_Panel.Preview Is Nothing Then Return False
 		m_rmViewport.SetProjection(DxVBLib.CONST_D3DRMPROJECTIONTYPE.D3DRMPROJECT_PERSPECTIVE)
 		m_rmViewport.Render(m_Panel.Preview.Frame)
 		Return True

@@ -66,7 +66,7 @@ Partial Public Class CMainForm
         ' Int(Rnd() * 3) gives 0, 1 or 2.
         _conductor.SetCharactor(CInt(Int(Rnd() * 3)))
 
-        readPanel()
+        If Not readPanel() Then Return False
 
         Return True
     End Function

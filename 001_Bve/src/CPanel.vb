@@ -178,7 +178,7 @@ Public Class CPanel
             Return result
         End Try
 
-        Dim Statement As String = Parse.Parse.InStatment(File.ReadLine).ToLower
+        Dim Statement As String = Parse.Parse.InStatment(If(File.ReadLine, "")).ToLower
 
         Dim Keyword As String = Nothing
         Dim Value As String = Nothing
@@ -186,6 +186,7 @@ Public Class CPanel
         ' The first line must read "version 1.0" after lowercasing, or nothing else is parsed.
         If Value <> "1.0" OrElse Keyword <> "version" Then
             result.Add(New BveException(filename, 1, "Format is not supported"))
+            File.Close()
             Return result
         End If
 
@@ -205,7 +206,7 @@ Public Class CPanel
         prevFrame = New FrameOperator(d3drm.CreateFrame(sceneFrame))
         prevFrame.Frame.SetPosition(sceneFrame, 0, 0, 1)
 
-        Dim num As Integer = 1
+        Dim num As Integer = 2
         Dim turn As Boolean
         Dim mode As Integer = Nothing
         Dim value2 As String = Nothing
@@ -258,106 +259,110 @@ Public Class CPanel
                         result.Add(New BveException(filename, num, "Syntax error: " + Statement))
                 End Select
             Else
-                If Statement.Length <> 0 Then
-                    Parse.Parse.SplitStatment(Statement, Keyword, Value)
-                    If mode = 1 Then
-                        Select Case Keyword
-                            Case "resolution"
-                                ' A non-numeric value throws an exception out of LoadFromFile
-                                ' instead of being added to result.
-                                m_Scale = CSng(Value)
-                            Case "left"
-                                m_limitP.Left = CSng(Value)
-                            Case "top"
-                                m_limitP.Top = CSng(Value)
-                            Case "right"
-                                m_limitP.Right = CSng(Value)
-                            Case "bottom"
-                                m_limitP.Bottom = CSng(Value)
-                            Case "daytimeimage"
-                                If Not LoadImageDay(Value) Then
-                                    result.Add(New BveException(filename, num, String.Format("{0}: {1}", New IO.FileNotFoundException().Message, Value)))
-                                End If
-                            Case "nighttimeimage"
-                                If Not LoadImageNight(Value) Then
-                                    result.Add(New BveException(filename, num, String.Format("{0}: {1}", New IO.FileNotFoundException().Message, Value)))
-                                End If
-                            Case "color"
-                                m_col = Parse.Parse.ToColor(Value)
-                            Case "transparentcolor"
-                                m_TrColor = Parse.Parse.ToColor(Value)
-                            Case "center"
-                                m_center = Parse.Parse.ToPoint(Value)
-                            Case "origin"
-                                m_origin = Parse.Parse.ToPoint(Value)
-                            Case Else
-                                result.Add(New BveException(filename, num, "Syntax error: " + Keyword))
-                        End Select
-                    Else
-                        With cur
+                Try
+                    If Statement.Length <> 0 Then
+                        Parse.Parse.SplitStatment(Statement, Keyword, Value)
+                        If mode = 1 Then
                             Select Case Keyword
-                                Case "subject"
-                                    Me.divIndex(Value, value2, .SubjectIndex)
-                                    .Subject = Me.getSubIndex(value2)
-                                    If .Subject Is Nothing Then
-                                        result.Add(New BveException(filename, num, "Syntax error: " + Value))
-                                    End If
-                                Case "location"
-                                    .SetPos(Parse.Parse.ToPoint(Value))
+                                Case "resolution"
+                                    ' A non-numeric value throws an exception out of LoadFromFile
+                                    ' instead of being added to result.
+                                    m_Scale = CSng(Value)
+                                Case "left"
+                                    m_limitP.Left = CSng(Value)
+                                Case "top"
+                                    m_limitP.Top = CSng(Value)
+                                Case "right"
+                                    m_limitP.Right = CSng(Value)
+                                Case "bottom"
+                                    m_limitP.Bottom = CSng(Value)
                                 Case "daytimeimage"
-                                    If Not .LoadImageDay(Value) Then
+                                    If Not LoadImageDay(Value) Then
                                         result.Add(New BveException(filename, num, String.Format("{0}: {1}", New IO.FileNotFoundException().Message, Value)))
                                     End If
                                 Case "nighttimeimage"
-                                    If Not .LoadNightImage(Value) Then
+                                    If Not LoadImageNight(Value) Then
                                         result.Add(New BveException(filename, num, String.Format("{0}: {1}", New IO.FileNotFoundException().Message, Value)))
                                     End If
-                                Case "transparentcolor"
-                                    .TransparentColor = Parse.Parse.ToColor(Value)
-                                Case "layer"
-                                    ' Only the upper end is clamped: layer 4 gives Z 0.75, 16 or
-                                    ' more gives 0, layer 0 gives 1 and a negative layer gives
-                                    ' more than 1.
-                                    .Z = CSng(1 - Math.Min(CInt(Value), 16) / 16)
                                 Case "color"
-                                    .Color = Parse.Parse.ToColor(Value)
-
-                                Case "radius"
-                                    cur.SetRadius(Value)
-                                Case "initialangle"
-                                    ' Degrees to radians, e.g. 90 gives about 1.5708.
-                                    cur.InitialAngle = CDbl(Value) * 0.01745329238474369
-                                Case "lastangle"
-                                    cur.LastAngle = CDbl(Value) * 0.01745329238474369
-                                Case "minimum"
-                                    cur.Min = Value
-                                Case "maximum"
-                                    cur.Max = Value
-                                Case "naturalfreq"
-                                    ' Using this key in a section of another gauge type makes
-                                    ' CType throw.
-                                    CType(cur, CNeedle).Omega = CSng(Value)
-                                Case "dampingratio"
-                                    CType(cur, CNeedle).Zeta = CSng(Value)
+                                    m_col = Parse.Parse.ToColor(Value)
+                                Case "transparentcolor"
+                                    m_TrColor = Parse.Parse.ToColor(Value)
+                                Case "center"
+                                    m_center = Parse.Parse.ToPoint(Value)
                                 Case "origin"
-                                    CType(cur, CNeedle).SetOrigin(Parse.Parse.ToPoint(Value))
-
-                                Case "step"
-                                    CType(cur, CDigiGauge).StepA = CSng(Value)
-
-                                Case "interval"
-                                    CType(cur, CDigitalNumber).Interval = CInt(Value)
-
-                                Case "width"
-                                    CType(cur, Timetable).SetWidth(CInt(Value))
-                                Case "height"
-                                    CType(cur, Timetable).SetHeight(CInt(Value))
+                                    m_origin = Parse.Parse.ToPoint(Value)
                                 Case Else
                                     result.Add(New BveException(filename, num, "Syntax error: " + Keyword))
                             End Select
-                        End With
+                        Else
+                            With cur
+                                Select Case Keyword
+                                    Case "subject"
+                                        Me.divIndex(Value, value2, .SubjectIndex)
+                                        .Subject = Me.getSubIndex(value2)
+                                        If .Subject Is Nothing Then
+                                            result.Add(New BveException(filename, num, "Syntax error: " + Value))
+                                        End If
+                                    Case "location"
+                                        .SetPos(Parse.Parse.ToPoint(Value))
+                                    Case "daytimeimage"
+                                        If Not .LoadImageDay(Value) Then
+                                            result.Add(New BveException(filename, num, String.Format("{0}: {1}", New IO.FileNotFoundException().Message, Value)))
+                                        End If
+                                    Case "nighttimeimage"
+                                        If Not .LoadNightImage(Value) Then
+                                            result.Add(New BveException(filename, num, String.Format("{0}: {1}", New IO.FileNotFoundException().Message, Value)))
+                                        End If
+                                    Case "transparentcolor"
+                                        .TransparentColor = Parse.Parse.ToColor(Value)
+                                    Case "layer"
+                                        ' Only the upper end is clamped: layer 4 gives Z 0.75, 16 or
+                                        ' more gives 0, layer 0 gives 1 and a negative layer gives
+                                        ' more than 1.
+                                        .Z = CSng(1 - Math.Min(CInt(Value), 16) / 16)
+                                    Case "color"
+                                        .Color = Parse.Parse.ToColor(Value)
+
+                                    Case "radius"
+                                        cur.SetRadius(Value)
+                                    Case "initialangle"
+                                        ' Degrees to radians, e.g. 90 gives about 1.5708.
+                                        cur.InitialAngle = CDbl(Value) * 0.01745329238474369
+                                    Case "lastangle"
+                                        cur.LastAngle = CDbl(Value) * 0.01745329238474369
+                                    Case "minimum"
+                                        cur.Min = Value
+                                    Case "maximum"
+                                        cur.Max = Value
+                                    Case "naturalfreq"
+                                        ' Using this key in a section of another gauge type makes
+                                        ' CType throw.
+                                        CType(cur, CNeedle).Omega = CSng(Value)
+                                    Case "dampingratio"
+                                        CType(cur, CNeedle).Zeta = CSng(Value)
+                                    Case "origin"
+                                        CType(cur, CNeedle).SetOrigin(Parse.Parse.ToPoint(Value))
+
+                                    Case "step"
+                                        CType(cur, CDigiGauge).StepA = CSng(Value)
+
+                                    Case "interval"
+                                        CType(cur, CDigitalNumber).Interval = CInt(Value)
+
+                                    Case "width"
+                                        CType(cur, Timetable).SetWidth(CInt(Value))
+                                    Case "height"
+                                        CType(cur, Timetable).SetHeight(CInt(Value))
+                                    Case Else
+                                        result.Add(New BveException(filename, num, "Syntax error: " + Keyword))
+                                End Select
+                            End With
+                        End If
                     End If
-                End If
+                Catch ex As Exception
+                    result.Add(New BveException(filename, num, ex.Message))
+                End Try
             End If
             num += 1
         Loop

@@ -154,6 +154,18 @@ Public Class Issue5OpenRouteTests
     End Sub
 
     <Fact>
+    Public Sub ATrainWhosePanelIsEmptySaysTheTrainCouldNotBeFound()
+        If ChildProcess.Spawn() Then Return
+        MainFormRunner.Run(MainFormRunner.TrainRoute("issue16_nopanel", "panel2.cfg", ""),
+            Sub(f)
+                Dim box As Form = MainFormRunner.FindDialog(CMainForm.APPTITLE)
+                Assert.Equal("The train could not be found.", MainFormRunner.MessageText(box))
+                MainFormRunner.ClickButton(box, "OK")
+            End Sub,
+            AddressOf AssertNoRouteIsOpen)
+    End Sub
+
+    <Fact>
     Public Sub AMissingRouteFileIsRefusedAndTheWindowWaits()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.Run(MainFormRunner.Route("nowhere\missing.csv"),

@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 
 Public Class Issue6TrainTests
@@ -88,6 +89,20 @@ Public Class Issue6TrainTests
             End Sub,
             Sub(f) Assert.Contains("10:00:0", MainFormRunner.Overlay(f)),
             Sub(f) Assert.Contains("Load", ats()))
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptySoundListAndAPanelValueThatIsNoNumberAreLoggedAndTheTrainRuns()
+        If ChildProcess.Spawn() Then Return
+        Dim panel As String = File.ReadAllText(Path.Combine(MainFormRunner.DataDir, "train", "sample", "panel2.cfg"))
+        MainFormRunner.Run(MainFormRunner.TrainRoute("issue16_lists", "sound.cfg", "", "panel2.cfg", panel.Replace("Resolution = 640", "Resolution = abc")),
+            Sub(f)
+                Dim log As CErrorForm = MainFormRunner.OpenForm(Of CErrorForm)()
+                Assert.Contains("sound.cfg(1) : Format is not supported", log.txtLog.Text)
+                Assert.Contains("panel2.cfg(3) : ", log.txtLog.Text)
+                log.btnOk.PerformClick()
+            End Sub,
+            Sub(f) Assert.Contains("10:00:0", MainFormRunner.Overlay(f)))
     End Sub
 
     <Fact>

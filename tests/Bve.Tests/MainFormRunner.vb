@@ -13,6 +13,19 @@ Public Class MainFormRunner
         Return DataDir & "\railway\route\" & name
     End Function
 
+    ''' <summary>Makes the train folder data\train\NAME from the sample train's Train.dat and the given files (a name, then its text, for each), and the route NAME.csv: notrain.csv naming that folder. Returns the route's path.</summary>
+    Public Shared Function TrainRoute(ByVal name As String, ByVal ParamArray files() As String) As String
+        Dim folder As String = Path.Combine(DataDir, "train", name)
+        Directory.CreateDirectory(folder)
+        File.Copy(Path.Combine(DataDir, "train", "sample", "Train.dat"), Path.Combine(folder, "Train.dat"), True)
+        For i As Integer = 0 To files.Length - 1 Step 2
+            File.WriteAllText(Path.Combine(folder, files(i)), files(i + 1))
+        Next
+        Dim routeText As String = File.ReadAllText(Path.Combine(DataDir, "railway", "route", "notrain.csv"))
+        File.WriteAllText(Path.Combine(DataDir, "railway", "route", name & ".csv"), routeText.Replace("Train.Folder missing", "Train.Folder " & name))
+        Return Route(name & ".csv")
+    End Function
+
     Public Shared Sub Start()
         StateInfo.SetKeyName("evtarel", "bve")
         SharedForm.DisplayConfig = New CDisplayConfig()
