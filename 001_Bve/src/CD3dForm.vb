@@ -172,6 +172,8 @@ Public Class CD3dForm
         '' be NICE and restore the original display mode...
         If m_Fullscreen Then m_dd.RestoreDisplayMode()
         bInitialized = False
+        ddsBackBuffer = Nothing
+        ddsPrimary = Nothing
         m_rmViewport = Nothing
         m_cameraFrame = Nothing
         m_rootFrame = Nothing

@@ -155,24 +155,24 @@ Partial Public Class CKeyAssign
     End Function
 
     Private Sub loadFromFile(ByVal filename As String, ByVal cfg() As Integer)
-        Dim r As New IO.StreamReader(filename)
         Dim line As String
         Dim key As String
         Dim value As String
-        Do
+        Using r As New IO.StreamReader(filename)
+            Do
 
-            line = r.ReadLine()
-            If line Is Nothing Then Exit Do
-            Parse.Parse.SplitStatment(line, key, value)
-            Try
-                ' Unknown names or non-numeric values are skipped, leaving that entry as it
-                ' was in cfg.
-                cfg(CInt(_keyIndex(key))) = CInt(value)
-            Catch
-                '知らないキー
-            End Try
-        Loop
-        r.Close()
+                line = r.ReadLine()
+                If line Is Nothing Then Exit Do
+                Parse.Parse.SplitStatment(line, key, value)
+                Try
+                    ' Unknown names or non-numeric values are skipped, leaving that entry as it
+                    ' was in cfg.
+                    cfg(CInt(_keyIndex(key))) = CInt(value)
+                Catch
+                    '知らないキー
+                End Try
+            Loop
+        End Using
     End Sub
 
     Private Sub cbProfile_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbProfile.SelectedIndexChanged

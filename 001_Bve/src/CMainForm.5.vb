@@ -37,8 +37,8 @@ Partial Public Class CMainForm
         Dim data As Integer
         Dim id As Integer
         Dim ver As Integer
-        ' Returning False here leaves the caller with no train data; the same happens, without
-        ' closing the file, when the header check below rejects the format.
+        ' Returning False here leaves the caller with no train data; the same happens when the
+        ' header check below rejects the format.
         If Not System.IO.File.Exists(fn) Then
             m_LogForm.Add("", 0, String.Format("{0}: {1}", New System.IO.FileNotFoundException().Message, fn))
             Return False
@@ -59,10 +59,12 @@ Partial Public Class CMainForm
 
             If (ver < 1210000 Or ver > 2000000) And ver <> 2060000 Then
                 m_LogForm.Add(fn, 0, "Format is not supported")
+                FileClose(data)
                 Exit Function
             End If
         Else
             m_LogForm.Add(fn, 0, "Format is not supported")
+            FileClose(data)
             Exit Function
         End If
 

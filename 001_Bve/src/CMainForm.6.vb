@@ -236,12 +236,13 @@ Partial Public Class CMainForm
 
 			'再生するファイルが変わった
 			If Not (StrComp(Doppler(iDoppler).File, Doppler(iDopplerPre).File) = 0) And Not (Len(Doppler(iDoppler).File) = 0) Then
-				' If the new file fails to load, ChDoppler keeps the previous sound, now stopped.
+				' If the new file fails to load, no sound plays until the next file.
 				If ChDoppler Is Nothing = False Then ChDoppler.StopA()
 				'エラーは全て無視する。
 				Try
 					ChDoppler = New CDsWave(Doppler(iDoppler).File)
 				Catch
+					ChDoppler = Nothing
 				End Try
 			End If
 
@@ -452,15 +453,17 @@ Partial Public Class CMainForm
 #End Region
 
 	''' <summary>
-	''' Reads "h.mmss": "10.3045" gives 10 * 3600000 + 30 * 60000 + 45 * 1000 = 37845000. Any parse
-	''' failure returns 0, the same value as midnight.
+	''' Reads "h.mmss": "10.3045" gives 10 * 3600000 + 30 * 60000 + 45 * 1000 = 37845000, and
+	''' "10.30", without seconds, gives 37800000. Any parse failure returns 0, the same value as
+	''' midnight.
 	''' </summary>
 	Private Function millisec(ByVal str As String) As Integer
 		Try
 			Dim h As Integer = CInt(Parse.Parse.SplitLeft(str, "."))
 			Dim strNoHour As String = Parse.Parse.SplitRight(str, ".")
 			Dim m As Integer = CInt(strNoHour.Substring(0, 2))
-			Dim s As Integer = CInt(strNoHour.Substring(2))
+			Dim s As Integer
+			If strNoHour.Length > 2 Then s = CInt(strNoHour.Substring(2))
 			Return h * 3600000 + m * 60000 + s * 1000
 		Catch
 			Return 0
@@ -554,7 +557,7 @@ Partial Public Class CMainForm
 			Do
 				l0 += 1
 				str = sReader.ReadLine								   '見出し(名前)
-			Loop While Strings.Left(str.TrimStart(New Char() {}), 1) <> "["
+			Loop While str IsNot Nothing AndAlso Strings.Left(str.TrimStart(New Char() {}), 1) <> "["
 		End If
 
 		While str IsNot Nothing
@@ -745,6 +748,8 @@ Partial Public Class CMainForm
 			l0 += 1
 			str = sReader.ReadLine
 		End While
+		sReader.Close()
+		If bHasPoly And (sDelimiter <> ",") Then mb.GenerateNormals(0, 0)
 		' The last builder is merged here, since only a later meshbuilder line merges the one
 		' before.
 		If mbStruct Is Nothing Then
@@ -753,8 +758,6 @@ Partial Public Class CMainForm
 			mbStruct.AddMeshBuilder(mb, 0)
 		End If
 		mbStruct.SetPerspective(1)
-
-		sReader.Close()
 	End Sub
 
 #End Region

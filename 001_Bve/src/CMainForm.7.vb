@@ -469,6 +469,7 @@ Partial Public Class CMainForm
                 For l = 0 To 23
                     If Not blockFrames(l) Is Nothing Then
                         fmBase.DeleteChild(blockFrames(l).Base)
+                        blockFrames(l).Dispose()
                         blockFrames(l) = Nothing
                     End If
                 Next

@@ -372,7 +372,7 @@ Partial Public Class CMainForm
 
     Private Sub AxMSComm1_OnComm(ByVal sender As Object, ByVal e As System.EventArgs) Handles AxMSComm1.OnComm
         '   Comm1イベントプロシージャ
-        Const comEvReceive As Integer = 1008
+        Const comEvReceive As Integer = 2
 
         Select Case AxMSComm1.CommEvent
             Case comEvReceive

@@ -49,6 +49,7 @@ Public Class CWatch
 		End Set
 	End Property
 	Private Sub CWatch_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
+		If Me._graphics IsNot Nothing Then Me._graphics.Dispose()
 		Me._graphics = Me.CreateGraphics
 	End Sub
 

@@ -131,6 +131,7 @@ Public Class Joystick
 
     Public Function createDevice() As Boolean
         'ジョイスティック作成
+        If joyDevice IsNot Nothing Then joyDevice.Unacquire()
         joyDevice = Nothing
         Try
             joyDevice = di.CreateDevice(joystickGuid)

@@ -85,6 +85,10 @@ Namespace DxVBLib
             _acquired = True
         End Sub
 
+        Public Sub Unacquire()
+            _acquired = False
+        End Sub
+
         Public Sub Poll()
         End Sub
 
