@@ -265,8 +265,8 @@ Public Class CPanel
                         If mode = 1 Then
                             Select Case Keyword
                                 Case "resolution"
-                                    ' A non-numeric value throws an exception out of LoadFromFile
-                                    ' instead of being added to result.
+                                    ' A non-numeric value throws, and its message is added to
+                                    ' result.
                                     m_Scale = CSng(Value)
                                 Case "left"
                                     m_limitP.Left = CSng(Value)
@@ -337,7 +337,7 @@ Public Class CPanel
                                         cur.Max = Value
                                     Case "naturalfreq"
                                         ' Using this key in a section of another gauge type makes
-                                        ' CType throw.
+                                        ' CType throw, and its message is added to result.
                                         CType(cur, CNeedle).Omega = CSng(Value)
                                     Case "dampingratio"
                                         CType(cur, CNeedle).Zeta = CSng(Value)
