@@ -37,6 +37,12 @@ Public Class Issue5OpenRouteTests
         Assert.False(f.mnuFileColse.Enabled)
     End Sub
 
+    Private Shared Sub SaysTheTrainCouldNotBeFound(ByVal f As CMainForm)
+        Dim box As Form = MainFormRunner.FindDialog(CMainForm.APPTITLE)
+        Assert.Equal("The train could not be found.", MainFormRunner.MessageText(box))
+        MainFormRunner.ClickButton(box, "OK")
+    End Sub
+
     Private Shared Sub Drop(ByVal f As CMainForm, ByVal path As String)
         Dim e As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {path}), 0, 0, 0, DragDropEffects.Copy Or DragDropEffects.Move, DragDropEffects.None)
         GetType(Control).GetMethod("OnDragEnter", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {e})
@@ -145,11 +151,7 @@ Public Class Issue5OpenRouteTests
     Public Sub ARouteWhoseTrainFolderIsMissingSaysTheTrainCouldNotBeFound()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.Run(MainFormRunner.Route("notrain.csv"),
-            Sub(f)
-                Dim box As Form = MainFormRunner.FindDialog(CMainForm.APPTITLE)
-                Assert.Equal("The train could not be found.", MainFormRunner.MessageText(box))
-                MainFormRunner.ClickButton(box, "OK")
-            End Sub,
+            AddressOf SaysTheTrainCouldNotBeFound,
             AddressOf AssertNoRouteIsOpen)
     End Sub
 
@@ -157,11 +159,7 @@ Public Class Issue5OpenRouteTests
     Public Sub ATrainWhosePanelIsEmptySaysTheTrainCouldNotBeFound()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.Run(MainFormRunner.TrainRoute("issue16_nopanel", "panel2.cfg", ""),
-            Sub(f)
-                Dim box As Form = MainFormRunner.FindDialog(CMainForm.APPTITLE)
-                Assert.Equal("The train could not be found.", MainFormRunner.MessageText(box))
-                MainFormRunner.ClickButton(box, "OK")
-            End Sub,
+            AddressOf SaysTheTrainCouldNotBeFound,
             AddressOf AssertNoRouteIsOpen)
     End Sub
 
