@@ -1,5 +1,5 @@
 /* Stand-in for the Windows DLL calls the program makes: winmm timeGetTime and PlaySound,
-   user32 GetClientRect. Mapped here by dllmap lines in 001_Bve/src/App.config. */
+   user32 GetClientRect. Mapped here by dllmap lines in Bve/App.config. */
 #include <dlfcn.h>
 #include <stdint.h>
 #include <stdlib.h>
