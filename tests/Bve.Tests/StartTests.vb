@@ -1,7 +1,7 @@
 Imports System.Diagnostics
 Imports System.IO
 
-Public Class Issue4StartTests
+Public Class StartTests
     Private Shared Sub CancelOpen(ByVal f As CMainForm)
         MainFormRunner.ClickButton(MainFormRunner.FindDialog("Open"), "Cancel")
     End Sub

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Text.RegularExpressions
 
-Public Class Issue5OpenRouteTests
+Public Class OpenRouteTests
     Private Shared ReadOnly Names As String() = {"First", "Second", "Third", "Last"}
 
     Private Shared Function Jumps(ByVal f As CMainForm) As String()
@@ -70,7 +70,7 @@ Public Class Issue5OpenRouteTests
             Sub(f) MainFormRunner.RunLater(f, Sub() Click(f.mnuFileOpen)),
             Sub(f)
                 Dim d As Form = MainFormRunner.FindDialog("Open")
-                d.Controls.OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = Path.Combine(MainFormRunner.DataDir, "railway/route/issue5_overrun.csv")
+                d.Controls.OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = Path.Combine(MainFormRunner.DataDir, "railway/route/overrun.csv")
                 MainFormRunner.ClickButton(d, "Open")
             End Sub,
             Sub(f)
@@ -158,7 +158,7 @@ Public Class Issue5OpenRouteTests
     <Fact>
     Public Sub ATrainWhosePanelIsEmptySaysTheTrainCouldNotBeFound()
         If ChildProcess.Spawn() Then Return
-        MainFormRunner.Run(MainFormRunner.TrainRoute("issue16_nopanel", "panel2.cfg", ""),
+        MainFormRunner.Run(MainFormRunner.TrainRoute("nopanel", "panel2.cfg", ""),
             AddressOf SaysTheTrainCouldNotBeFound,
             AddressOf AssertNoRouteIsOpen)
     End Sub
@@ -181,10 +181,10 @@ Public Class Issue5OpenRouteTests
     Public Sub F5ReloadsTheRouteAndShiftF5OnlyTheTrain()
         If ChildProcess.Spawn() Then Return
         MainFormRunner.SetDevelopmentMode()
-        Dim route As String = Path.Combine(MainFormRunner.DataDir, "railway/route/issue5_reload.csv")
+        Dim route As String = Path.Combine(MainFormRunner.DataDir, "railway/route/reload.csv")
         Dim text As String = File.ReadAllText(Path.Combine(MainFormRunner.DataDir, "railway/route/sample.csv"))
         File.WriteAllText(route, text)
-        MainFormRunner.Run(MainFormRunner.Route("issue5_reload.csv"),
+        MainFormRunner.Run(MainFormRunner.Route("reload.csv"),
             Sub(f)
                 Click(f.mnuJump.MenuItems(2))
                 File.WriteAllText(route, text.Replace("Third", "Renamed"))
@@ -209,7 +209,7 @@ Public Class Issue5OpenRouteTests
         strokes.AddRange(Enumerable.Repeat(CType(ka(CKeyAssign.EKeyIndex.p_p), Keys), 5))
         strokes.Add(Keys.F8)
         ' The train leaves at 10:00:30 and is at the route's end within two minutes: the clock shows while the route stays open.
-        MainFormRunner.Run(MainFormRunner.Route("issue5_overrun.csv"),
+        MainFormRunner.Run(MainFormRunner.Route("overrun.csv"),
             Sub(f) MainFormRunner.KeyDown(f, strokes.ToArray()),
             MainFormRunner.WaitFor(Sub(f) Assert.True(String.CompareOrdinal(Regex.Match(MainFormRunner.Overlay(f), "\d\d:\d\d:\d\d").Value, "10:03:00") >= 0, MainFormRunner.Overlay(f))),
             Sub(f) Assert.True(f.mnuFileColse.Enabled),

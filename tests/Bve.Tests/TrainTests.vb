@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 
-Public Class Issue6TrainTests
+Public Class TrainTests
     Private Shared Function Field(ByVal form As CMainForm, ByVal name As String) As Object
         Dim fi As FieldInfo = GetType(CMainForm).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
         If fi Is Nothing Then Return GetType(CMainForm).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)
@@ -78,7 +78,7 @@ Public Class Issue6TrainTests
     Public Sub TrainFolderOpensAndItsMistakeIsLogged()
         If ChildProcess.Spawn() Then Return
         Dim ats As Func(Of String()) = MainFormRunner.AtsTrace()
-        MainFormRunner.Run(MainFormRunner.Route("issue6.csv"),
+        MainFormRunner.Run(MainFormRunner.Route("ats.csv"),
             Sub(f)
                 Dim log As CErrorForm = MainFormRunner.OpenForm(Of CErrorForm)()
                 Assert.Contains("Syntax error: #BOGUS", log.txtLog.Text)
@@ -95,7 +95,7 @@ Public Class Issue6TrainTests
     Public Sub AnEmptySoundListAndAPanelValueThatIsNoNumberAreLoggedAndTheTrainRuns()
         If ChildProcess.Spawn() Then Return
         Dim panel As String = File.ReadAllText(Path.Combine(MainFormRunner.DataDir, "train", "sample", "panel2.cfg"))
-        MainFormRunner.Run(MainFormRunner.TrainRoute("issue16_lists", "sound.cfg", "", "panel2.cfg", panel.Replace("Resolution = 640", "Resolution = abc")),
+        MainFormRunner.Run(MainFormRunner.TrainRoute("lists", "sound.cfg", "", "panel2.cfg", panel.Replace("Resolution = 640", "Resolution = abc")),
             Sub(f)
                 Dim log As CErrorForm = MainFormRunner.OpenForm(Of CErrorForm)()
                 Assert.Contains("sound.cfg(1) : Format is not supported", log.txtLog.Text)
@@ -137,7 +137,7 @@ Public Class Issue6TrainTests
         MainFormRunner.SetDevelopmentMode()
         Dim ats As Func(Of String()) = MainFormRunner.AtsTrace()
         ' The window starts 20 m ahead: from 20 km/h the train stops past it.
-        MainFormRunner.Run(MainFormRunner.Route("issue6.csv"),
+        MainFormRunner.Run(MainFormRunner.Route("ats.csv"),
             Sub(f) MainFormRunner.OpenForm(Of CErrorForm)().btnOk.PerformClick(),
             Sub(f) MainFormRunner.PressKeys(f, Keys.F8),
             MainFormRunner.WaitFor(Sub(f) Assert.Equal("DoorClose", MainFormRunner.LastDoorLine(ats))),

@@ -1,6 +1,6 @@
 Imports System.Text.RegularExpressions
 
-Public Class Issue7DriverTextsTests
+Public Class DriverTextsTests
     Private Shared Function Number(ByVal form As CMainForm, ByVal pattern As String) As Double
         Return Double.Parse(Regex.Match(MainFormRunner.Overlay(form), pattern).Groups(1).Value, Globalization.CultureInfo.InvariantCulture)
     End Function
@@ -55,7 +55,7 @@ Public Class Issue7DriverTextsTests
         MainFormRunner.SetDevelopmentMode()
         Dim ats As Func(Of String()) = MainFormRunner.AtsTrace()
         Dim score As String = ""
-        MainFormRunner.Run(MainFormRunner.Route("issue7.csv"),
+        MainFormRunner.Run(MainFormRunner.Route("stop.csv"),
             Sub(f) MainFormRunner.PressKeys(f, Keys.F6, Keys.F8),
             MainFormRunner.WaitFor(Sub(f) Assert.Equal("DoorClose", MainFormRunner.LastDoorLine(ats))),
             Sub(f) MainFormRunner.PressKeys(f, Keys.F8),

@@ -2,7 +2,7 @@ Imports System.Diagnostics
 Imports System.IO
 Imports System.Reflection
 
-Public Class Issue8DialogTests
+Public Class DialogTests
     Private Shared Sub Options(ByVal f As CMainForm, ByVal controller As Integer)
         Dim o As COption = MainFormRunner.OpenForm(Of COption)()
         CType(MainFormRunner.FindControl(o, "Keyboard"), ComboBox).SelectedIndex = controller
@@ -15,7 +15,7 @@ Public Class Issue8DialogTests
     Public Sub AssignedKeyIsKeptAndDrivesTheTrain()
         If ChildProcess.Spawn() Then Return
         Dim route As String = MainFormRunner.Route("sample.csv")
-        Dim profile As String = Path.Combine(Application.StartupPath, "key assignments", "issue8.cfg")
+        Dim profile As String = Path.Combine(Application.StartupPath, "key assignments", "saved.cfg")
         MainFormRunner.Run(route,
             Sub(f) MainFormRunner.ClickMenuLater(f, f.mnuOption),
             Sub(f) MainFormRunner.ClickButtonLater(f, MainFormRunner.OpenForm(Of COption)(), "Keys..."),
@@ -24,14 +24,14 @@ Public Class Issue8DialogTests
             Sub(f) MainFormRunner.ClickLater(f, MainFormRunner.OpenForm(Of CKeyAssign)().btnExport),
             Sub(f)
                 Dim box As CInputBox = MainFormRunner.OpenForm(Of CInputBox)()
-                MainFormRunner.FindControl(box, "").Text = "issue8"
+                MainFormRunner.FindControl(box, "").Text = "saved"
                 MainFormRunner.ClickButton(box, "OK")
             End Sub,
             Sub(f)
                 Dim ka As CKeyAssign = MainFormRunner.OpenForm(Of CKeyAssign)()
                 ka.cbProfile.SelectedItem = "(Default)"
                 Assert.Equal("Z", ka.btnPp.Text)
-                ka.cbProfile.SelectedItem = "issue8"
+                ka.cbProfile.SelectedItem = "saved"
                 Assert.Equal("W", ka.btnPp.Text)
                 MainFormRunner.ClickLater(f, ka.btnDelete)
             End Sub,
