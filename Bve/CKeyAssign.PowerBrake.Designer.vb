@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Partial Class CKeyAssign
-#Region "ÉtÉHÅ[Éཬï™ÇÃÉfÉUÉCÉi"
+#Region " Windows フォーム デザイナで生成されたコード "
 	Inherits System.Windows.Forms.Form
 	
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
