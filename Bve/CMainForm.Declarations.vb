@@ -1,5 +1,4 @@
 Option Explicit On 
-Imports scfggen.TYPE
 Partial Public Class CMainForm
     Inherits CD3dForm
 

@@ -1,4 +1,3 @@
-Imports pug
 Imports System.IO
 Imports System.Math
 Imports System.Windows.Forms

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports DxVBLib
 
-' Route reader (shared/route-format.md) and the unloading of a route or train.
+' Route reader and the unloading of a route or train.
 Partial Public Class CMainForm
 
     Private Function readRoute() As Boolean

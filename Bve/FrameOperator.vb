@@ -5,9 +5,6 @@ Imports DxVBLib.Direct3DRMFrame3
 Imports DxVBLib.Direct3DRMUserVisual
 Imports scfggen
 
-Imports pug.Math.Number
-Imports pug.Math.Geometry3D
-
 Public Class FrameOperator
     Inherits CollectionBase
     Implements IDisposable
