@@ -174,14 +174,14 @@ Partial Public Class CMainForm
                         ' puts the start on the block's front plane, z = 0.
                         d = CSng(v0.X * Math.Sin(th1) / v1.z)
                         groundBlock.SetTrackPosition(i, fBk - d * v1.x, v0.Y - d * v1.y, 0)
-                        Dim ORigin As D3DVECTOR
-                        ' ORigin is the up vector for the track segment. Its dot product with v1
+                        Dim up As D3DVECTOR
+                        ' The up vector for the track segment. Its dot product with v1
                         ' is -x²y + y(x²+z²) - z²y = 0, so it stays perpendicular to v1 in the
                         ' plane of v1 and the vertical axis.
-                        ORigin.x = -v1.x * v1.y
-                        ORigin.y = CSng(v1.x ^ 2 + v1.z ^ 2)
-                        ORigin.z = -v1.z * v1.y
-                        groundBlock.SetTrackOrientation(i, v1.x, v1.y, v1.z, ORigin.x, ORigin.y, ORigin.z)
+                        up.x = -v1.x * v1.y
+                        up.y = CSng(v1.x ^ 2 + v1.z ^ 2)
+                        up.z = -v1.z * v1.y
+                        groundBlock.SetTrackOrientation(i, v1.x, v1.y, v1.z, up.x, up.y, up.z)
                         ' Fw is the lateral offset at the far end, which transformPlatform uses
                         ' for the front edge.
                         two(CInt(i)).Fw = CSng(u1.X * Math.Cos(th0) + u1.X * Math.Sin(th0) * v1.x / v1.z)
@@ -726,12 +726,12 @@ Partial Public Class CMainForm
         Dim j As Integer
         Dim m As Integer
         Dim flagDev As Boolean
-        Dim m_GlowEnabled As Boolean
+        Dim oldGlow As Boolean
         With m_Option
             i = .BlockCount
             j = .Controller
             m = .Port
-            m_GlowEnabled = .EnableGlow
+            oldGlow = .EnableGlow
             flagDev = .IsDevelopmentMode
             .TopMost = m_Fullscreen
             .ShowDialog()
@@ -758,7 +758,7 @@ Partial Public Class CMainForm
             End If
 
             'メニューの設定
-            If (.BlockCount <> i) Or (.EnableGlow <> m_GlowEnabled) Then _drawBlock = EDrawBlock.All
+            If (.BlockCount <> i) Or (.EnableGlow <> oldGlow) Then _drawBlock = EDrawBlock.All
         End With
         restore()
     End Sub

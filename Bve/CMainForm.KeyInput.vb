@@ -20,11 +20,9 @@ Partial Public Class CMainForm
     ''' fog changes gradually instead of jumping.
     ''' </summary>
     Private Sub setFog() '霧設定
-        Dim Gokei As DxVBLib.Direct3DRMFrame3
-        Dim Ukiagari As Single
-        Dim Ukihen As Single
+        Dim weight As Single
+        Dim weightBk As Single
 
-        Gokei = m_trainFrame
         With Fog(iFog)
             ' A ZStart equal to VIEWDIST switches fog off for this entry, as does a cleared
             ' EnableFog option. The blended values below are only computed when fog is on.
@@ -32,23 +30,21 @@ Partial Public Class CMainForm
                 ' The blend weight is BlockRem / 25. At 25 or more the current fog entry applies
                 ' fully, and at 0 the previous entry (iFogBk) applies fully. For example, BlockRem
                 ' 10 gives 0.4 of the current entry and 0.6 of the previous one.
-                Ukiagari = _vehicleState.BlockRem / 25
-                Ukihen = 1 - Ukiagari
+                weight = _vehicleState.BlockRem / 25
+                weightBk = 1 - weight
                 '霧開始
-                Gokei.SetSceneFogParams(Ukiagari * .ZStart + Ukihen * Fog(iFogBk).ZStart, _
-                Ukiagari * .ZEnd + Ukihen * Fog(iFogBk).ZEnd, _
+                m_trainFrame.SetSceneFogParams(weight * .ZStart + weightBk * Fog(iFogBk).ZStart, _
+                weight * .ZEnd + weightBk * Fog(iFogBk).ZEnd, _
                 0)
-                Gokei.SetSceneFogColor(McD3dLib.CreateColorArgb( _
-                CInt(Ukiagari * .Col.R + Ukihen * Fog(iFogBk).Col.R), _
-                CInt(Ukiagari * .Col.G + Ukihen * Fog(iFogBk).Col.G), _
-                CInt(Ukiagari * .Col.B + Ukihen * Fog(iFogBk).Col.B)))
-                Gokei.SetSceneFogEnable(D_TRUE)
+                m_trainFrame.SetSceneFogColor(McD3dLib.CreateColorArgb( _
+                CInt(weight * .Col.R + weightBk * Fog(iFogBk).Col.R), _
+                CInt(weight * .Col.G + weightBk * Fog(iFogBk).Col.G), _
+                CInt(weight * .Col.B + weightBk * Fog(iFogBk).Col.B)))
+                m_trainFrame.SetSceneFogEnable(D_TRUE)
             Else
-                Gokei.SetSceneFogEnable(D_FALSE)
+                m_trainFrame.SetSceneFogEnable(D_FALSE)
             End If
         End With
-        ' Releases this method's reference to the frame.
-        Gokei = Nothing
     End Sub
 
     Private Sub mnuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAbout.Click

@@ -267,11 +267,11 @@ Partial Public Class CMainForm
 					'周波数[Hz];Frequency:22050[Hz]
 					dblFreq = (1 + (.Velocity * (Doppler(iDoppler).Dst - .Location - Spec.z) / dblR / 1224)) * 22050
 					'パン[db];Pan:(-1*sign(dblX))*100db*(1-|dblX|)
-					Dim vBduValue As Integer = -Math.Sign(dblX) * CDsWave.ToDb(1 - Math.Abs(dblX) / dblR)
+					Dim pan As Integer = -Math.Sign(dblX) * CDsWave.ToDb(1 - Math.Abs(dblX) / dblR)
 					' At dblR = 10 the volume is -1000; straight ahead at Velocity 20 the
 					' frequency is (1 + 20 / 1224) * 22050, about 22410. The pan sign is the
 					' opposite of the sign of dblX.
-					ChDoppler.PlayLoopingNew(CInt(dblVol), vBduValue, CInt(dblFreq))
+					ChDoppler.PlayLoopingNew(CInt(dblVol), pan, CInt(dblFreq))
 				End If
 			End If
 
@@ -355,16 +355,16 @@ Partial Public Class CMainForm
 		' copy is loaded. With neither file, or a file whose format is refused, the error is logged
 		' and False is returned.
 		If Not File.Exists(cfgFile) Then
-			Dim errFile As String = m_TrainPath + "panel.cfg"
-			If Not File.Exists(errFile) Then
-				m_LogForm.Add("", 0, String.Format("{0}; {1}", New System.IO.FileNotFoundException().Message, errFile))
+			Dim oldCfgFile As String = m_TrainPath + "panel.cfg"
+			If Not File.Exists(oldCfgFile) Then
+				m_LogForm.Add("", 0, String.Format("{0}; {1}", New System.IO.FileNotFoundException().Message, oldCfgFile))
 				Return False
 			Else
 				'旧形式の            場合
-				drawLogo(BackgroundLogo.Images.Loading, errFile)
+				drawLogo(BackgroundLogo.Images.Loading, oldCfgFile)
 
 				Dim oldPanel As New CPanelCfg()
-				oldPanel.ReadFromFile(errFile)
+				oldPanel.ReadFromFile(oldCfgFile)
 
 				'旧形式ファイルで，かつ要素が十分でないが，起動するには支障ない場合
 				oldPanel.Path = Application.StartupPath + "\default\"	 '代替素材の参照先パス
@@ -528,7 +528,7 @@ Partial Public Class CMainForm
 		Dim sReader As New StreamReader(sPath, System.Text.Encoding.GetEncoding(932), True)
 
 		'Shift-JIS を指定する．
-		Dim sDelimiter As String, sInt As String					 'デリミタ，演算前整数
+		Dim sDelimiter As String					 'デリミタ
 		Dim l0 As Integer, l As Integer
 		Dim str As String, tmp As String							 '行文字列，結果を一時保持
 		Dim inp As String, cmd As String							 '入力，命令
@@ -562,8 +562,7 @@ Partial Public Class CMainForm
 		While str IsNot Nothing
 			' Text after ";" is dropped as a comment.
 			str = Parse.Parse.SplitLeft(str.TrimStart(New Char() {}), ";").TrimStart(New Char() {})
-			sInt = Parse.Parse.SplitLeft(str, sDelimiter)
-			cmd = RTrim(sInt)
+			cmd = RTrim(Parse.Parse.SplitLeft(str, sDelimiter))
 			cmd = removeQuot(cmd)
 			inp = Parse.Parse.SplitRight(str, sDelimiter).TrimStart(New Char() {})
 			' In .b3d, normals are regenerated once a run of face lines ends.

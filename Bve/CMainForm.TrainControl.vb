@@ -51,7 +51,7 @@ Partial Public Class CMainForm
 
 
         '勾配抵抗算出
-        Dim GRadeed As Single = -ResistG * Convert.Resist
+        Dim GradeResist As Single = -ResistG * Convert.Resist
 
         'VS算出
 
@@ -257,9 +257,9 @@ Partial Public Class CMainForm
                         ' Recharging draws the main reservoir, and prsEr rises by 4× what Mr lost,
                         ' capped at 5.
                         If prsEr < Math.Min(_compressor.Mr, 5) Then
-                            Dim Prsrsr As Single = _compressor.Mr
+                            Dim PrsBfDrn As Single = _compressor.Mr
                             _compressor.Mr = _compressor.Mr - Spec.PrsMoveDown / (10 * _envi.Fps)
-                            prsEr = Math.Min(prsEr + 4 * (Prsrsr - _compressor.Mr), 5)
+                            prsEr = Math.Min(prsEr + 4 * (PrsBfDrn - _compressor.Mr), 5)
                             '↓非常弛緩
                             _cabSounds.EmgBrakeRel()
                         End If
@@ -532,14 +532,14 @@ Partial Public Class CMainForm
                                  * RailAdhesion(iRailAdhesion).sng _
                                  * Spec.AdhesionRnd(0) / (Spec.PrsOrd * ManWRate)
 
-        Dim AdMaxhD As Single
+        Dim AdhesionBase As Single
 
         ' The two adhesion curves nearly meet at 60: 4/7 ≈ 0.571 and 85/145 ≈ 0.586.
         If _vehicleState.Speed < 60 Then
-            AdMaxhD = Spec.Adhesion _
+            AdhesionBase = Spec.Adhesion _
                       * RailAdhesion(iRailAdhesion).sng * (1 + 0.05F * _vehicleState.Speed) / (1 + 0.1F * _vehicleState.Speed)
         Else
-            AdMaxhD = Spec.Adhesion _
+            AdhesionBase = Spec.Adhesion _
                       * RailAdhesion(iRailAdhesion).sng * 85 / (_vehicleState.Speed + 85)
         End If
 
@@ -550,7 +550,7 @@ Partial Public Class CMainForm
         For i As Integer = 0 To 1
             idlVelocity = Velocity(i) - _vehicleState.Velocity
             ' Adhesion falls with wheel–body slip, e.g. the factor is 1 at 0 and 0.6 at 5.
-            AdhesionMax = AdMaxhD * ((1 + 0.04F * Math.Abs(idlVelocity)) _
+            AdhesionMax = AdhesionBase * ((1 + 0.04F * Math.Abs(idlVelocity)) _
                         / (1 + 0.2F * Math.Abs(idlVelocity))) _
                         * Spec.AdhesionRnd(i) * Spec.Weight * Spec.MRate _
                         * ManWRate * GRAVITY _
@@ -578,7 +578,7 @@ Partial Public Class CMainForm
         With _vehicleState
 
             '列車運動
-            .Velocity += (GRadeed + VsMax) / _envi.Fps '速度m毎秒
+            .Velocity += (GradeResist + VsMax) / _envi.Fps '速度m毎秒
             Dim myDirc As Integer = .Direction
             .Velocity -= Resist * myDirc / _envi.Fps
             ' If resistance alone reversed the direction, the train stops at 0 and the overshoot
@@ -610,7 +610,7 @@ Partial Public Class CMainForm
 
             _indicator.Speed = _materSpeed
 
-            Acceleration = GRadeed + VsMax - Resist * myDirc '加速度
+            Acceleration = GradeResist + VsMax - Resist * myDirc '加速度
 
             .AddDistance(.Velocity / (3.6F * _envi.Fps))
 

@@ -32,7 +32,7 @@ Partial Public Class CMainForm
         Dim d As Single
         Dim f1, f2, f3, f4, k As Integer
         Dim A(3) As Single
-        Dim Classfile, T As String
+        Dim motorSuffix, T As String
         Dim fn As String = m_TrainPath & "Train.dat"
         Dim data As Integer
         Dim id As Integer
@@ -279,10 +279,10 @@ Partial Public Class CMainForm
                     '----Moter--------------------------------------
                     If Strings.Left(UCase$(T), 6) = "#MOTOR" Then
                         '--identfy of Moter---------------
-                        Classfile = Mid$(UCase$(T), 7)
+                        motorSuffix = Mid$(UCase$(T), 7)
                         ' A bare "#MOTOR" fills table row 0; "_P2", "_B1" and "_B2" fill rows 1, 2
                         ' and 3. Any other suffix is also treated as row 0.
-                        Select Case Classfile
+                        Select Case motorSuffix
                             Case "_P2"
                                 k = 1
                             Case "_B1"
@@ -600,9 +600,8 @@ vbsError:
 
     Private Sub motorSound()
         Dim i, j As Integer
-        Dim k, frq As Integer
+        Dim k As Integer
         Dim iMot() As Integer
-        Dim vol As Integer
 
         ' k indexes the 800-row motor tables and is capped at 799.
         k = Math.Min(Int(Math.Abs(Velocity(0)) * 5), 799)
@@ -628,14 +627,13 @@ vbsError:
                 End If
             Next
             For i = 0 To 1
-                frq = j + i : vol = k
                 If iChMotor(i) <> -1 Then
                     ' Volume scales with the square root of the current share, capped at 1. A
                     ' table volume of 127 at a current of 125 gives sqrt(0.25) = 0.5.
                     _cabSounds.PlayMotor( _
-                        iChMotor(i), Vvvf(frq, vol).vol / 127 * _
+                        iChMotor(i), Vvvf(j + i, k).vol / 127 * _
                         Math.Sqrt(Math.Min(Math.Abs(Current(0)) / CURRENTMAX, 1)), _
-                        Vvvf(frq, vol).frq _
+                        Vvvf(j + i, k).frq _
                     )
                 End If
             Next
@@ -687,7 +685,7 @@ vbsError:
     Private Sub moveFrame()
         Dim World As Single
         Dim zoomH As Single
-        Dim fogend As Single
+        Dim texU As Single
         Dim lngQuads As Integer
 
         With _ourTrack
@@ -711,12 +709,12 @@ vbsError:
             zoomH = zoomH - Int(zoomH)
             With _mbBack
                 lngQuads = _backImage(Back(iBack).lng).x
-                fogend = lngQuads * zoomH
-                .SetTextureCoordinates(3, fogend, 1)
-                .SetTextureCoordinates(0, fogend, 0)
-                fogend = lngQuads * (zoomH + 1 / 3!)
-                .SetTextureCoordinates(1, fogend, 0)
-                .SetTextureCoordinates(2, fogend, 1)
+                texU = lngQuads * zoomH
+                .SetTextureCoordinates(3, texU, 1)
+                .SetTextureCoordinates(0, texU, 0)
+                texU = lngQuads * (zoomH + 1 / 3!)
+                .SetTextureCoordinates(1, texU, 0)
+                .SetTextureCoordinates(2, texU, 1)
             End With
         End With
 
