@@ -213,7 +213,7 @@ End Class
 
 
 ''' <summary>
-''' One door. _opening means open. _closing means a close is scheduled for _timeClose and takes
+''' One door. _closing means a close is scheduled for _timeClose and takes
 ''' effect in Run.
 ''' </summary>
 Public Class CDoor
@@ -221,7 +221,7 @@ Public Class CDoor
     Private _envi As CEnvironment
     Private _timeClose As Integer
     Private _timeGeton As Integer
-    Private _closing, _opening As Boolean
+    Private _closing, _opened As Boolean
     Private _crowd As Integer
     Public Sub New(ByVal envi As CEnvironment)
         _envi = envi
@@ -229,11 +229,11 @@ Public Class CDoor
 
     Public Property IsOpened() As Boolean
         Get
-            Return _opening
+            Return _opened
         End Get
         Set(ByVal Value As Boolean)
-            _opening = Value
-            _closing = Not _opening
+            _opened = Value
+            _closing = Not _opened
             _timeGeton = 0
             _crowd = 0
         End Set
@@ -246,7 +246,7 @@ Public Class CDoor
 
     Public Sub Close()
         ' Each call while the door is open reschedules the close with fresh random delays.
-        If Not _opening Then Return
+        If Not _opened Then Return
         Dim ps As Single
         Dim delay As Integer = 0
         ' Arctangent curve centred on crowd 211. A crowd of 211 gives 0.5, a crowd of 0 gives
@@ -269,7 +269,7 @@ Public Class CDoor
 
     Public Sub Open()
         _closing = False
-        _opening = True
+        _opened = True
     End Sub
 
     Public Sub AddTime(ByVal time As Integer, ByVal crowd As Integer)
@@ -282,8 +282,8 @@ Public Class CDoor
     Public Sub Run()
         ' A door shuts only when it is open, has a scheduled close, and that time has been
         ' reached.
-        If _opening And _closing And _envi.SimTime >= _timeClose Then
-            _opening = False
+        If _opened And _closing And _envi.SimTime >= _timeClose Then
+            _opened = False
             _crowd = 0
         End If
     End Sub

@@ -162,10 +162,10 @@ Public Class CLineBreaker
             ' Closing needs 5 more speed units than dropping; with ReviveLimit 0.2 it closes
             ' at 5.2 and drops below 0.2, so it does not chatter near the limit.
             If (Not emgFlag) And (Not _p.Relay) And Math.Abs(_speed) >= _revLim + 5 Then
-                Dim emg As Integer
+                Dim minNotch As Integer
                 ' With BrakeType 2, notch 1 alone does not close the brake relay.
-                If _brkType = 2 Then emg = 1 Else emg = 0
-                If bn > emg Then _b.Relay = True
+                If _brkType = 2 Then minNotch = 1 Else minNotch = 0
+                If bn > minNotch Then _b.Relay = True
             End If
         End If
 

@@ -51,7 +51,7 @@ Public Class CPanel
 
 
     ''' <summary>
-    ''' Each value a gauge can show is kept in an array, even a single value. getSubIndex hands the
+    ''' Each value a gauge can show is kept in an array, even a single value. getSubject hands the
     ''' array object itself to a gauge as its Subject, and the setters overwrite elements in place,
     ''' so the gauge keeps reading the same object.
     ''' </summary>
@@ -300,7 +300,7 @@ Public Class CPanel
                                 Select Case Keyword
                                     Case "subject"
                                         Me.divIndex(Value, value2, .SubjectIndex)
-                                        .Subject = Me.getSubIndex(value2)
+                                        .Subject = Me.getSubject(value2)
                                         If .Subject Is Nothing Then
                                             result.Add(New BveException(filename, num, "Syntax error: " + Value))
                                         End If
@@ -564,7 +564,7 @@ Public Class CPanel
     ''' returns Nothing, which LoadFromFile reports as a syntax error. "doorl" and "doorr" are
     ''' Nothing unless LeftDoors and RightDoors were assigned before loading.
     ''' </summary>
-    Private Function getSubIndex(ByVal subname As String) As Object
+    Private Function getSubject(ByVal subname As String) As Object
         subname = subname.ToLower
         Select Case subname
             Case "true" : Return m_true

@@ -82,15 +82,15 @@ Public Class CVehicleState
         ' 現在の位置を修正
         Me._location = Math.Min(Math.Max(dist, 0), Me._limit)
         ' 正しいブロックを算出する
-        Dim Block As Integer = Me._block
+        Dim oldBlock As Integer = Me._block
         ' Int floors first. Example: 63.4 gives block 2 and BlockRem 13.4.
         Me._block = CInt(Int(Me._location) \ 25)
         ' ブロック内をの位置求める
         Me._blockRem = CSng(Me._location - (25 * Me._block))
         ' ブロックの更新通知
-        If Me._block <> Block Then
+        If Me._block <> oldBlock Then
             ' ブロックシフト数を通知
-            RaiseEvent BlockChanged(Me, New BlockEventArgs(Me._block - Block))
+            RaiseEvent BlockChanged(Me, New BlockEventArgs(Me._block - oldBlock))
         End If
         ' 位置の更新通知
         If Me._location <> Me._locationOld Then

@@ -28,14 +28,14 @@ Public Class CWatch
 #Region "public"
 	Public Sub UpdateValue()
 		Dim i As Integer
-		Dim Text As String
+		Dim lines As String
 		For i = 0 To VALUEMAX
 			' Each slot becomes one line, and empty slots become blank lines.
-			Text = CType(Text & (Me._value(i) & vbCrLf), String)
+			lines &= Me._value(i) & vbCrLf
 		Next i
 		Try
 			Me._graphics.Clear(Me.BackColor)
-			Me._graphics.DrawString(Text, Me._font, Me._brush, 0, 0)
+			Me._graphics.DrawString(lines, Me._font, Me._brush, 0, 0)
 		Catch
 		End Try
 	End Sub

@@ -88,26 +88,26 @@ Public Class VariableReplacer
                 s = s & str.Substring(inx)
                 Exit Do
             End If
-            Dim rbr, i1 As Integer
+            Dim rbr, lbr As Integer
             ' The name is the text between "$" and the first "(" after it. The arguments are
             ' parsed with this replacer, so nested $ expressions are expanded first.
-            rbr = BracketFinder.findBracket(str, dl + 1, i1)
+            rbr = BracketFinder.findBracket(str, dl + 1, lbr)
             If rbr >= 0 Then
                 Dim mthd As New MethodString(Me)
-                mthd.Method = str.Substring(dl + 1, i1 - dl - 1).TrimEnd.ToLower
-                mthd.ParseParams(str.Substring(i1 + 1, rbr - i1 - 1))
+                mthd.Method = str.Substring(dl + 1, lbr - dl - 1).TrimEnd.ToLower
+                mthd.ParseParams(str.Substring(lbr + 1, rbr - lbr - 1))
                 s &= str.Substring(inx, dl - inx)
                 Select Case mthd.Method
                     Case "sub"
                         s &= var(Integer.Parse(mthd.Params.Item(0)))
                         inx = rbr + 1
                     Case "rnd"
-                        Dim i2, i3, i4 As Integer
-                        i2 = Integer.Parse(mthd.Params.Item(0))
-                        i3 = Integer.Parse(mthd.Params.Item(1))
+                        Dim lower, upper As Integer
+                        lower = Integer.Parse(mthd.Params.Item(0))
+                        upper = Integer.Parse(mthd.Params.Item(1))
                         ' The result is a whole number from the first argument to the second,
                         ' inclusive. $rnd(1;6) gives 1 to 6.
-                        s &= (CInt(Int(Rnd() * (i3 - i2 + 1))) + i2).ToString
+                        s &= (CInt(Int(Rnd() * (upper - lower + 1))) + lower).ToString
                         inx = rbr + 1
                     Case "chr"
                         s &= Chr(Integer.Parse(mthd.Params.Item(0))).ToString

@@ -116,7 +116,7 @@ End Class
 Public Class Timetable
 	Inherits CPanelControl
 
-	Private m_lamp As Boolean = False
+	Private m_visible As Boolean = False
 	Private _width As Integer = 0
 	Private _height As Integer = 0
 	Private tableShift As D3DVECTOR
@@ -143,21 +143,21 @@ Public Class Timetable
 	End Sub
 
 	Public Sub SetVisible(ByVal value As Boolean)
-		If value = Me.m_lamp Then Return
+		If value = Me.m_visible Then Return
 		If value = False Then
 			Me.m_panel.Frame.DeleteVisual(CType(Me.m_mbDay, Direct3DRMVisual))
 			If Not Me.m_txNight Is Nothing Then Me.m_panel.Frame.DeleteVisual(CType(Me.m_mbNight, Direct3DRMVisual))
-			Me.m_lamp = False
+			Me.m_visible = False
 		ElseIf Not Me.m_mbDay Is Nothing Then
 			Me.m_panel.Frame.AddVisual(CType(Me.m_mbDay, Direct3DRMVisual))
 			If Not Me.m_txNight Is Nothing Then Me.m_panel.Frame.AddVisual(CType(Me.m_mbNight, Direct3DRMVisual))
-			Me.m_lamp = True
+			Me.m_visible = True
 		End If
 	End Sub
 
 	Public ReadOnly Property Visible() As Boolean
 		Get
-			Return m_lamp
+			Return m_visible
 		End Get
 	End Property
 
