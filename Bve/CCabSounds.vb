@@ -301,8 +301,8 @@ Public Class CCabSounds
     ''' stay inside the Ats block.
     ''' </summary>
     Public Sub AtsSound(ByVal index As Integer, ByRef ctrl As Integer)
-        If _col(CInt(ESound.Ats) + index) Is Nothing Then Return
-        With _col(CInt(ESound.Ats) + index)
+        If _col(ESound.Ats + index) Is Nothing Then Return
+        With _col(ESound.Ats + index)
             Select Case ctrl
                 Case 1
                     .PlayNew()
@@ -421,7 +421,7 @@ Public Class CCabSounds
         Dim i As Integer
         For i = 0 To SWITCHCOUNT - 1
             If _col(ESound.Switch + i) IsNot Nothing Then
-                With _col(CInt(ESound.Switch) + i)
+                With _col(ESound.Switch + i)
                     If i = index Then
                         .Volume = CDsWave.ToDb(freqRate)
                     Else
@@ -438,8 +438,8 @@ Public Class CCabSounds
         Dim i As Integer
         For i = 0 To SWITCHCOUNT - 1
             ' An index outside 0-7 plays nothing.
-            If i = index And _col(CInt(ESound.Switch) + i) IsNot Nothing Then
-                _col(CInt(ESound.Switch) + i).Play()
+            If i = index And _col(ESound.Switch + i) IsNot Nothing Then
+                _col(ESound.Switch + i).Play()
             End If
         Next
     End Sub

@@ -37,7 +37,7 @@ Public Class CCabView
 
     Public Property Z() As Single
         Get
-            Return CType(m_shift.z, Single)
+            Return m_shift.z
         End Get
         Set(ByVal Value As Single)
             ' Zoom is clamped between zoomOutLimit (1 by default) and 5.2083335. Move uses the

@@ -65,9 +65,8 @@ Public Class CD3dForm
 
         ' The clear runs outside the Try, so an exception from it reaches the caller instead of
         ' returning False.
-        m_rmViewport.Clear(CType(DxVBLib.CONST_D3DRMVIEWPORTCLEARFLAGS.D3DRMCLEAR_TARGET Or _
-                        DxVBLib.CONST_D3DRMVIEWPORTCLEARFLAGS.D3DRMCLEAR_ZBUFFER, _
-                        DxVBLib.CONST_D3DRMVIEWPORTCLEARFLAGS))
+        m_rmViewport.Clear(DxVBLib.CONST_D3DRMVIEWPORTCLEARFLAGS.D3DRMCLEAR_TARGET Or _
+                        DxVBLib.CONST_D3DRMVIEWPORTCLEARFLAGS.D3DRMCLEAR_ZBUFFER)
 
         Try
             renderFrame()
@@ -150,12 +149,11 @@ Public Class CD3dForm
         End If
 
         '' Set device quality...
-        m_rmDevice.SetQuality(CType(DxVBLib.CONST_D3DRMRENDERQUALITY.D3DRMLIGHT_ON Or DxVBLib.CONST_D3DRMRENDERQUALITY.D3DRMFILL_SOLID Or _
-            DxVBLib.CONST_D3DRMRENDERQUALITY.D3DRMSHADE_GOURAUD, DxVBLib.CONST_D3DRMRENDERQUALITY))
+        m_rmDevice.SetQuality(DxVBLib.CONST_D3DRMRENDERQUALITY.D3DRMLIGHT_ON Or DxVBLib.CONST_D3DRMRENDERQUALITY.D3DRMFILL_SOLID Or _
+            DxVBLib.CONST_D3DRMRENDERQUALITY.D3DRMSHADE_GOURAUD)
         m_rmDevice.SetTextureQuality(DxVBLib.CONST_D3DRMTEXTUREQUALITY.D3DRMTEXTURE_LINEAR)
-        m_rmDevice.SetRenderMode(CType(DxVBLib.CONST_D3DRMRENDERMODEFLAGS.D3DRMRENDERMODE_BLENDEDTRANSPARENCY Or _
-           DxVBLib.CONST_D3DRMRENDERMODEFLAGS.D3DRMRENDERMODE_SORTEDTRANSPARENCY, _
-           DxVBLib.CONST_D3DRMRENDERMODEFLAGS))
+        m_rmDevice.SetRenderMode(DxVBLib.CONST_D3DRMRENDERMODEFLAGS.D3DRMRENDERMODE_BLENDEDTRANSPARENCY Or _
+           DxVBLib.CONST_D3DRMRENDERMODEFLAGS.D3DRMRENDERMODE_SORTEDTRANSPARENCY)
 
         '' Make the frames and set up the basic Viewport...
         m_rootFrame = m_rm.CreateFrame(Nothing)

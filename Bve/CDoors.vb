@@ -31,10 +31,9 @@ Public Class CDoors : Implements IDisposable
             _door(i).IsOpened = value
             _doorLamp(i) = value
         Next i
-        ' CInt(True) is -1, and shifting left then right by 31 keeps it -1, while False stays 0.
-        ' Run and Open only test zero against non-zero, and the next Run replaces it with a real
-        ' count.
-        _count = CInt(value) << 31 >> 31
+        ' CInt(True) is -1 and CInt(False) is 0. Run and Open only test zero against non-zero,
+        ' and the next Run replaces it with a real count.
+        _count = CInt(value)
         ' Open returns early unless _closing is set, so a train initialised closed can still be
         ' opened.
         _closing = Not value
@@ -123,15 +122,11 @@ Public Class CDoors : Implements IDisposable
 
     Public Sub ReOpen()
         If Not _closing Then Return
-        Dim door, savedDoor As CDoor
+        Dim door As CDoor
         ' Only doors still open are reopened, and Open drops their pending close. Doors that have
         ' already shut stay shut.
         For Each door In _door
-            savedDoor = door
-            With savedDoor
-                If .IsOpened Then .Open()
-            End With
-            savedDoor = Nothing
+            If door.IsOpened Then door.Open()
         Next
         If _envi.SimTime < _timeClose Then
             ' Clearing the deadline lets the next Close start a new window. _closing stays True,
@@ -263,7 +258,7 @@ Public Class CDoor
         If Rnd() < ps Then
             delay += 1500 + Int(Rnd() * 1500)
         End If
-        _timeClose = _envi.SimTime + _res + CInt(delay)
+        _timeClose = _envi.SimTime + _res + delay
         _closing = True
     End Sub
 

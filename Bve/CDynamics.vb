@@ -301,8 +301,7 @@ Public Class CDynamics
     'Y方向のサス粘性
     Public Property cy() As Single
         Get
-            Dim d As Single = _C1
-            Return d
+            Return _C1
         End Get
         Set(ByVal Value As Single)
             _C1 = Value

@@ -130,8 +130,7 @@ Partial Public Class CMainForm
         Do While MyRail(iMyRail + 1).Dst \ 25 <= currentBlock
             iMyRail += 1
         Loop
-        Dim mbRail0 As Direct3DRMMeshBuilder3 = mbRail(MyRail(iMyRail).lng)
-        groundBlock.AddMeshBuilder(0, mbRail0)
+        groundBlock.AddMeshBuilder(0, mbRail(MyRail(iMyRail).lng))
         Dim two(15) As STwoPoints
         For i = 1 To 15
             With Rails(i)
@@ -157,7 +156,7 @@ Partial Public Class CMainForm
                         v0.Y = .y
                     End With
                     Dim fBk As Single = CSng(v0.X * Math.Cos(th1))
-                    two(CInt(i)).Bk = fBk
+                    two(i).Bk = fBk
                     ' Only when the rail's next point falls in the next block is the track aimed
                     ' at it. Otherwise it runs straight ahead.
                     If .Rail(.Idx + 1).Dst \ 25 = currentBlock + 1 Then
@@ -184,13 +183,13 @@ Partial Public Class CMainForm
                         groundBlock.SetTrackOrientation(i, v1.x, v1.y, v1.z, up.x, up.y, up.z)
                         ' Fw is the lateral offset at the far end, which transformPlatform uses
                         ' for the front edge.
-                        two(CInt(i)).Fw = CSng(u1.X * Math.Cos(th0) + u1.X * Math.Sin(th0) * v1.x / v1.z)
+                        two(i).Fw = CSng(u1.X * Math.Cos(th0) + u1.X * Math.Sin(th0) * v1.x / v1.z)
                     Else
                         groundBlock.SetTrackPosition(i, fBk, v0.Y, 0)
                         groundBlock.SetTrackOrientation(i, 0, 0, 1, 0, 1, 0)
                         ' With no target point, both ends share one offset, so platforms stay
                         ' parallel.
-                        two(CInt(i)).Fw = two(CInt(i)).Bk
+                        two(i).Fw = two(i).Bk
                     End If
                 End If
             End With
@@ -390,17 +389,16 @@ Partial Public Class CMainForm
         Loop
 
         For i = _beacon.Index To _beacon.Count - 1
-            Dim btnTarget As Beacon = _beacon(i)
-            Dim iDst As Integer = btnTarget.Distance \ 25
+            Dim target As Beacon = _beacon(i)
+            Dim iDst As Integer = target.Distance \ 25
             If currentBlock < iDst Then
                 Exit For
             ElseIf currentBlock = iDst Then
                 ' A failure building one beacon's mesh leaves that beacon out, and the rest of the
                 ' block is still built.
                 Try
-                    Dim btn As Beacon = _beacon(i)
-                    Dim mb00 As Direct3DRMMeshBuilder3 = DirectCast(_mbBeacon(btn.MeshType).CloneObject(), Direct3DRMMeshBuilder3)
-                    mb00.Translate(0, 0, CSng(btn.Distance - currentBlock * 25))
+                    Dim mb00 As Direct3DRMMeshBuilder3 = DirectCast(_mbBeacon(target.MeshType).CloneObject(), Direct3DRMMeshBuilder3)
+                    mb00.Translate(0, 0, CSng(target.Distance - currentBlock * 25))
                     groundBlock.AddMeshBuilder(0, mb00)
                 Catch ex As Exception
                 End Try
@@ -430,8 +428,7 @@ Partial Public Class CMainForm
         Do While Ground(iGround + 1).Dst \ 25 <= currentBlock
             iGround += 1
         Loop
-        Dim k As Integer = Ground(iGround).lng
-        Dim gndptn() As Integer = groundPattern(k)
+        Dim gndptn() As Integer = groundPattern(Ground(iGround).lng)
         ' Ground meshes cycle through the pattern by block number.
         groundBlock.SetGround(mbGround(gndptn(currentBlock Mod gndptn.Length)), RailHeight(currentBlock), _ourTrack.GetSlope(currentBlock))
 
@@ -494,11 +491,9 @@ Partial Public Class CMainForm
                 lp.x = CSng((1 - Math.Cos(25 * fRi)) / fRi)
                 lp.z = CSng(Math.Sin(25 * fRi) / fRi)
             End If
-            Dim fSw As Single
-            fSw = _ourTrack.GetSwAngle(j)
             ' The switch angle turns the heading before this block is placed. The curve's own turn
             ' (25·fRi) is added only after, so it affects the next block.
-            th0 += fSw
+            th0 += _ourTrack.GetSwAngle(j)
             v.x = CSng(lp.x * Math.Cos(th0) + lp.z * Math.Sin(th0))
             v.z = CSng(-lp.x * Math.Sin(th0) + lp.z * Math.Cos(th0))
             th0 += 25 * fRi

@@ -404,7 +404,7 @@ Partial Public Class CMainForm
             End If
             ' Load ratio is 1 + min(passengers × ManWeight, AdaptLoad) × Cars / Weight. For
             ' example, 100 passengers × 0.06 = 6, capped at 10; 6 × 4 cars / 30 = 0.8, giving 1.8.
-            AdaptLRatio = 1.0! + CSng(Math.Min(_passenger.Now * Convert.ManWeight, Spec.AdaptLoad)) * Spec.Cars / Spec.Weight
+            AdaptLRatio = 1.0! + Math.Min(_passenger.Now * Convert.ManWeight, Spec.AdaptLoad) * Spec.Cars / Spec.Weight
         Else
             _ats.DoorOpened()
             doorOpend(True)

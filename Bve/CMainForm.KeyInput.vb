@@ -638,7 +638,7 @@ Partial Public Class CMainForm
         Else
             cfg = String.Empty
             ' Without ats.cfg, a default plugin from the Default folder is chosen by PassageAlarm.
-            dll = CStr(Application.StartupPath & "\Default\")
+            dll = Application.StartupPath & "\Default\"
             If Spec.PassageAlarm = 2 Then
                 dll &= "ats1.dll"
             Else

@@ -326,7 +326,7 @@ Partial Public Class CMainForm
                                           0) * Spec.PrsOrd / (_mascon.MaxBrake + CInt(Spec.CnsBrake))
 
             End If
-            PrsBrake = CType((CurrentSum * _vehicleState.Direction), Single)
+            PrsBrake = CurrentSum * _vehicleState.Direction
             Dim PrsMaxEbPw As Single
             ' With ElcAir 2, the regenerative current as a pressure is subtracted from the air
             ' command. Otherwise this offset is 0.
@@ -436,7 +436,7 @@ Partial Public Class CMainForm
                             ' (1−MRate)/24 and group 1 takes MRate/24, e.g. MRate 0.5 gives 1/48
                             ' each. Dividing the Mr drop by it at 381 returns PrsIncreFlow as the
                             ' BC rise.
-                            DrainFlow = (CInt(1 - i) - Spec.MRate * Math.Sign(0.5 - i)) / 24
+                            DrainFlow = (1 - i - Spec.MRate * Math.Sign(0.5 - i)) / 24
 
                             _compressor.Mr -= PrsIncreFlow * DrainFlow
                             If PrsBc(i) >= 0.2F And BcPos(i) < 1000 Then
@@ -505,7 +505,7 @@ Partial Public Class CMainForm
                   * Spec.PrsMoveUp / (BPTOBC * _envi.Fps), Single)
                         PrsBfDrn = _compressor.Mr
 
-                        DrainFlow = (CInt(1 - i) - Spec.MRate * Math.Sign(0.5 - i)) / 16
+                        DrainFlow = (1 - i - Spec.MRate * Math.Sign(0.5 - i)) / 16
                         _compressor.Mr -= PrsIncreFlow * DrainFlow
 
 
@@ -527,7 +527,7 @@ Partial Public Class CMainForm
 
         'ブレーキ減速
         Resist += Spec.Decelerate _
-                                 * (PrsBc(0) * (CInt(1) - Spec.MRate) + PrsBc(1) * Spec.MRate) _
+                                 * (PrsBc(0) * (1 - Spec.MRate) + PrsBc(1) * Spec.MRate) _
                                  * (1.5F * (1 + 0.03F * _vehicleState.Speed) / (1 + 0.07F * _vehicleState.Speed)) _
                                  * RailAdhesion(iRailAdhesion).sng _
                                  * Spec.AdhesionRnd(0) / (Spec.PrsOrd * ManWRate)
@@ -554,7 +554,7 @@ Partial Public Class CMainForm
                         / (1 + 0.2F * Math.Abs(idlVelocity))) _
                         * Spec.AdhesionRnd(i) * Spec.Weight * Spec.MRate _
                         * ManWRate * GRAVITY _
-                        * (CInt(1) - FlangePrs)
+                        * (1 - FlangePrs)
             If Math.Abs(Vsf(i)) <= AdhesionMax And Not blnSlip(i) Then
                 Dirc_VS(i) = 0
                 ' 3.6 matches the units of Velocity, since distance per frame is
@@ -568,7 +568,7 @@ Partial Public Class CMainForm
                 Velocity(i) = Velocity(i) + 3.6F * (Vsf(i) - AdhesionMax * Dirc_VS(i)) _
                        / (0.15F * Spec.Weight * Spec.MRate * _envi.Fps)
                 VsMax = VsMax + 3.6F * AdhesionMax * Dirc_VS(i) _
-                        / (Spec.Weight * (ManWRate + 0.15F * (CInt(1) - Spec.MRate)) * 2)
+                        / (Spec.Weight * (ManWRate + 0.15F * (1 - Spec.MRate)) * 2)
                 blnSlip(i) = True
             End If
         Next i
@@ -632,7 +632,7 @@ Partial Public Class CMainForm
             Else
                 Dim a As Single = CType((_envi.SimTime - PrcTrainPoint(iPrcTrainPoint).lng) _
                                       / (PrcTrainPoint(iPrcTrainPoint + 1).lng - PrcTrainPoint(iPrcTrainPoint).lng), Single)
-                PrcTrain = (CInt(1) - a) * PrcTrainPoint(iPrcTrainPoint).Dst _
+                PrcTrain = (1 - a) * PrcTrainPoint(iPrcTrainPoint).Dst _
                            + a * PrcTrainPoint(iPrcTrainPoint + 1).Dst
                 Exit Sub
             End If
@@ -664,14 +664,10 @@ Partial Public Class CMainForm
     End Sub
 
     Private Sub updateSignals()
-        Dim sig As Boolean
-
-
         _section.UpdatePreTrainSection(Math.Min(PrcTrain, LimitDst))
         _section.UpdateCurrent(_vehicleState.Location)
-        sig = _section.UpdateSigns()
         ' The flag stays set until refreshSignals consumes it.
-        _needToUpSig = _needToUpSig Or sig
+        _needToUpSig = _needToUpSig Or _section.UpdateSigns()
         _conductor.Repeater = _section.Forward.Sign > 0
     End Sub
 
@@ -847,7 +843,7 @@ Partial Public Class CMainForm
         _materSpeed = 0
         PosStation = 1
         If Not blnRe Then
-            _envi.SimTime = CInt(_sta(1).Arrival)
+            _envi.SimTime = _sta(1).Arrival
             _passenger.SetCurretStation(1)
             ' Rnd is in [0,1), so the start lands within ±1 of station 1.
             _vehicleState.SetLocation(_sta(1).Pos + 2 * Rnd() - 1)

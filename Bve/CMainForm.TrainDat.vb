@@ -741,11 +741,9 @@ vbsError:
                 _airSusL.Run(.FrontLeftSus, .RearLeftSus)
                 _airSusR.Run(.FrontRightSus, .RearRightSus)
 
-                With _dyn
-                    Dim thetaX As Single = .Thx
-                    m_trainFrame.SetOrientation(Nothing, -.Thy, thetaX, 1, .Thz, 1, -thetaX)
-                    m_trainFrame.SetPosition(Nothing, -.X - Spec.x, -.Y - Spec.y + _dyn.H0, -Spec.z - Spec.CarLen / 2)
-                End With
+                Dim thetaX As Single = .Thx
+                m_trainFrame.SetOrientation(Nothing, -.Thy, thetaX, 1, .Thz, 1, -thetaX)
+                m_trainFrame.SetPosition(Nothing, -.X - Spec.x, -.Y - Spec.y + .H0, -Spec.z - Spec.CarLen / 2)
             End With
         Else
             With _viewer
@@ -753,12 +751,10 @@ vbsError:
                 vec.X = Math.Cos(.Pitch)
                 vec.Y = Math.Sin(.Pitch)
 
-                With _dyn
-                    ' In viewer mode the cab frame follows only the viewer pitch and sits at the
-                    ' origin.
-                    m_trainFrame.SetOrientation(Nothing, 0, -vec.Y, vec.X, 0, vec.X, vec.Y)
-                    m_trainFrame.SetPosition(Nothing, 0, 0, 0)
-                End With
+                ' In viewer mode the cab frame follows only the viewer pitch and sits at the
+                ' origin.
+                m_trainFrame.SetOrientation(Nothing, 0, -vec.Y, vec.X, 0, vec.X, vec.Y)
+                m_trainFrame.SetPosition(Nothing, 0, 0, 0)
             End With
         End If
     End Sub

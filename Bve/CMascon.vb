@@ -159,7 +159,7 @@ Public Class CMascon
 
     Public Sub ChangeBrake(ByVal add As Integer)
         ' The upper bound bMax + 1 lets this reach the emergency notch.
-        Brake = CInt(Math.Min(Math.Max(_brake + add, 0), _bMax + 1))
+        Brake = Math.Min(Math.Max(_brake + add, 0), _bMax + 1)
     End Sub
 
     Public Sub ChangeSingle(ByVal add As Integer)

@@ -390,7 +390,7 @@ Public Class CPanel
     Private Sub setTransparents()
         ' The default Color.FromArgb(0) turns colour keying off, so that exact colour can never be
         ' made transparent.
-        If CInt(m_TrColor.ToArgb) = 0 Then Return
+        If m_TrColor.ToArgb = 0 Then Return
         setTransparent(dayTexture)
         setTransparent(nightTexture)
     End Sub
@@ -499,15 +499,14 @@ Public Class CPanel
                 .SetTextureCoordinates(2, 0, 1)
                 .SetTextureCoordinates(3, 1, 1)
             End If
-            Dim material As Direct3DRMMaterial2 = d3drm.CreateMaterial(0)
-            .SetMaterial(material)
+            .SetMaterial(d3drm.CreateMaterial(0))
         End With
     End Sub
     Private Sub createMeshBuilder()
         ' Pixels become world units by dividing by resolution, e.g. 1024 px at resolution 1024
         ' gives 1 unit.
-        m_sizeF.X = CSng(m_size.X / m_Scale)
-        m_sizeF.Y = CSng(m_size.Y / m_Scale)
+        m_sizeF.X = m_size.X / m_Scale
+        m_sizeF.Y = m_size.Y / m_Scale
         Dim rect As New System.Drawing.RectangleF(0, 0, m_sizeF.X, m_sizeF.Y)
 
         createRect(dayMeshBuilder, dayTexture, 0.96875F, rect)
@@ -536,8 +535,8 @@ Public Class CPanel
         ' The larger ratio of visible plane to panel span, so the zoomed-out view stays within the
         ' limits on both axes.
         zoomOutLimit = Math.Max(2 * visiblePlane.X / (m_limit.Right - m_limit.Left), 2 * visiblePlane.Y / (m_limit.Top - m_limit.Bottom))
-        m_shiftHome.x = (CInt(m_center.X - m_origin.X)) / m_Scale
-        m_shiftHome.y = -CInt(m_center.Y - m_origin.Y) / m_Scale
+        m_shiftHome.x = (m_center.X - m_origin.X) / m_Scale
+        m_shiftHome.y = -(m_center.Y - m_origin.Y) / m_Scale
 
         ' The home distance is never below 1.
         m_shiftHome.z = Math.Max(zoomOutLimit, 1.0!)

@@ -17,7 +17,7 @@ Public Class CVehicleState
 #End Region
 
 #Region " 定数 "
-    Public Const MAXSPEED As Integer = CType(360, Integer)
+    Public Const MAXSPEED As Integer = 360
 #End Region
 
 #Region " Event(制御されたイベント) "

@@ -83,8 +83,8 @@ Public Class CViewer
         ' held.
         _velocity.z = Math.Min( _
                 Math.Max(_velocity.z + _accZ * ACCELARATION * _envi.Delta, -100), 100)
-        _pos.X += CType(_velocity.x * YAWRATE * _envi.Delta, Single)
-        _pos.Y += CType(_velocity.y * YAWRATE * _envi.Delta, Single)
+        _pos.X += _velocity.x * YAWRATE * _envi.Delta
+        _pos.Y += _velocity.y * YAWRATE * _envi.Delta
         ' SetVehicleState must have been called before Move.
         _vehicle.AddDistance(_velocity.z * YAWRATE * _envi.Delta)
 

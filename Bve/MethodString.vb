@@ -110,7 +110,7 @@ Public Class VariableReplacer
                         s &= (CInt(Int(Rnd() * (upper - lower + 1))) + lower).ToString
                         inx = rbr + 1
                     Case "chr"
-                        s &= Chr(Integer.Parse(mthd.Params.Item(0))).ToString
+                        s &= Chr(Integer.Parse(mthd.Params.Item(0)))
                         inx = rbr + 1
                     Case Else
                         ' For an unknown name, only the "$" is kept, and scanning resumes just

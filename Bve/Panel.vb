@@ -343,8 +343,7 @@ Public Class CDigiGauge
 			End If
 			.GenerateNormals(0.0!, 0)
 			.SetColor(McD3dLib.CreateColorArgb(Me.m_col))
-			Dim mt As Direct3DRMMaterial2 = Me.m_panel.Direct3DRM.CreateMaterial(0)
-			.SetMaterial(mt)
+			.SetMaterial(Me.m_panel.Direct3DRM.CreateMaterial(0))
 		End With
 		Me.m_panel.Frame.AddVisual(CType(Me.m_mbDay, Direct3DRMVisual))
 	End Sub
