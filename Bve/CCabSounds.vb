@@ -404,7 +404,7 @@ Public Class CCabSounds
 #Region "Start Loop"
 
     Public Sub SetRoll(ByVal freqRate As Single, ByVal fade As Single, ByVal index1 As Integer, ByVal index2 As Integer)
-        setRuns(0, freqRate, freqRate, fade, index1, index2)
+        setRuns(ESound.Rolling, freqRate, freqRate, fade, index1, index2)
     End Sub
 
     Public Sub SetFlange(ByVal volRate As Single, ByVal fade As Single, ByVal index1 As Integer, ByVal index2 As Integer)
@@ -475,9 +475,9 @@ Public Class CCabSounds
     End Sub
 
     Public Sub PlayMotor(ByVal index As Integer, ByVal vol As Single, ByVal freq As Integer)
-        ' 24 is ESound.Motor; index must be 0-15 to stay in the motor block.
-        If _col(24 + index) IsNot Nothing Then
-            With _col(24 + index)
+        ' index must be 0-15 to stay in the motor block.
+        If _col(ESound.Motor + index) IsNot Nothing Then
+            With _col(ESound.Motor + index)
                 .Volume = CDsWave.ToDb(vol)
                 .Frequency = freq
                 .PlayLooping()
@@ -486,8 +486,8 @@ Public Class CCabSounds
     End Sub
 
     Public Sub StopMotor(ByVal index As Integer)
-        If _col(24 + index) IsNot Nothing Then
-            _col(24 + index).StopA()
+        If _col(ESound.Motor + index) IsNot Nothing Then
+            _col(ESound.Motor + index).StopA()
         End If
     End Sub
 

@@ -324,7 +324,7 @@ Partial Public Class CMainForm
                 If currentBlock = l Then
                     Dim fCrlFw As Single = CSng(Signaler(i).Dst - currentBlock * 25)
                     ' Signal objects are reused as a ring of 16 slots chosen by signal index.
-                    Dim t As Integer = i Mod 16
+                    Dim t As Integer = i Mod SIGCNT
                     With m_sig(t)
                         .SetSignal(m_sigOrigin(Signaler(i).Idx))
                         Dim fY As Single = Signaler(i).y
@@ -463,7 +463,7 @@ Partial Public Class CMainForm
             ' A full rebuild first detaches all 24 slots so none of them stays attached to fmBase.
             Case EDrawBlock.All
                 Dim l As Integer
-                For l = 0 To 23
+                For l = 0 To BLOCKS - 1
                     If Not blockFrames(l) Is Nothing Then
                         fmBase.DeleteChild(blockFrames(l).Base)
                         blockFrames(l).Dispose()

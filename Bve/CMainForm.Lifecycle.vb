@@ -292,7 +292,7 @@ Partial Public Class CMainForm
         If Not createDevice(Me.Handle) Then
             ' Error texts come from lbErrors items by index, so reordering those items changes
             ' which message appears.
-            System.Windows.Forms.MessageBox.Show(CStr(lbErrors.Items.Item(2)), APPTITLE, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            System.Windows.Forms.MessageBox.Show(CStr(lbErrors.Items.Item(DialogTexts.D3drmError)), APPTITLE, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         End If
         Return True
@@ -313,7 +313,7 @@ Partial Public Class CMainForm
 #If DEBUG Then
             System.Windows.Forms.MessageBox.Show(ex.ToString)
 #End If
-            System.Windows.Forms.MessageBox.Show(CStr(lbErrors.Items.Item(5)), APPTITLE, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            System.Windows.Forms.MessageBox.Show(CStr(lbErrors.Items.Item(DialogTexts.InvalidResolution)), APPTITLE, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             SharedForm.DisplayConfig.Fullscreen = False
             SharedForm.DisplayConfig.ShowWhenStart = True
             b = InitD3d()
@@ -331,7 +331,7 @@ Partial Public Class CMainForm
         CDsWave.McDsLib = New CDirectSound(CD3dForm.Dx7)
         ' A zero result shows the error, but SetFormat still runs.
         If CDsWave.McDsLib.Init(Me.Handle, DxVBLib.CONST_DSSCLFLAGS.DSSCL_PRIORITY) = 0 Then
-            System.Windows.Forms.MessageBox.Show(CStr(lbErrors.Items.Item(3)), APPTITLE, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            System.Windows.Forms.MessageBox.Show(CStr(lbErrors.Items.Item(DialogTexts.DsoundError)), APPTITLE, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
         ' 44100 Hz, 16-bit, stereo.
         CDsWave.McDsLib.SetFormat(44100, 16, 2)

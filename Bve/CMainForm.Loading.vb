@@ -690,7 +690,7 @@ Partial Public Class CMainForm
 							l += 1
 						Loop While l <= 3
 						' The angle is given in degrees and turned into radians.
-						McD3dLib.Rotate(m_rm, mb, opp(0), opp(1), opp(2), opp(3) * 0.017453292F)
+						McD3dLib.Rotate(m_rm, mb, opp(0), opp(1), opp(2), opp(3) * McD3dLib.DEG2RAD)
 					Case "generatenormals"
 						'法線生成
 						mb.GenerateNormals(0, 0)

@@ -94,7 +94,7 @@ Partial Public Class CMainForm
             .Translate(0, 2, 0)
             .SetColor(CreateColorArgb(176, 176, 176))
         End With
-        For i = 0 To 15
+        For i = 0 To SIGCNT - 1
             m_sig(i) = New CSignal
         Next
 

@@ -680,9 +680,9 @@ Partial Public Class CMainForm
             ' m_sig is a ring of 16 slots indexed by Mod 16. Only signals within BlockCount blocks
             ' ahead and fewer than 16 past iSignaler are updated.
             Do While Signaler(i).Dst \ 25 < _vehicleState.Block + m_Option.BlockCount _
-                     And i < iSignaler + 16 '***プリロード分も更新するため i < iSignaler + 16 追加
-                If i < iSignaler + 16 Then _
-                    m_sig(i Mod 16).ChangeSignal(_section(Signaler(i).Section).Sign)
+                     And i < iSignaler + SIGCNT '***プリロード分も更新するため i < iSignaler + SIGCNT 追加
+                If i < iSignaler + SIGCNT Then _
+                    m_sig(i Mod SIGCNT).ChangeSignal(_section(Signaler(i).Section).Sign)
                 i += 1
             Loop
             _needToUpSig = False
@@ -690,10 +690,10 @@ Partial Public Class CMainForm
 
         k = iSignaler
         Do While Signaler(k).Dst \ 25 < _vehicleState.Block + m_Option.BlockCount And
-                  k < iSignaler + 16 '***プリロード分も更新するため k < iSignaler + 16 追加
+                  k < iSignaler + SIGCNT '***プリロード分も更新するため k < iSignaler + SIGCNT 追加
             Dim Zi As Single = IIf(mnuViewer.Checked, _
                                    _viewer.Z, m_Panel.Z)
-            m_sig(k Mod 16).SetDist(CType((Signaler(k).Dst - _vehicleState.Location) / Zi, Single))
+            m_sig(k Mod SIGCNT).SetDist(CType((Signaler(k).Dst - _vehicleState.Location) / Zi, Single))
             k += 1
         Loop
     End Sub

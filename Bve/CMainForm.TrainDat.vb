@@ -705,7 +705,7 @@ vbsError:
 
             ' zoomH is the fractional turn of the heading, in [0, 1). The background quad spans a
             ' third of the panorama, so zoomH = 0.5 with x = 3 maps u from 1.5 to 2.5.
-            zoomH = (.Compass + World) / (2 * System.Math.PI)
+            zoomH = (.Compass + World) / McD3dLib.PI2
             zoomH = zoomH - Int(zoomH)
             With _mbBack
                 lngQuads = _backImage(Back(iBack).lng).x

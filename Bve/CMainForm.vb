@@ -121,7 +121,7 @@ Partial Public Class CMainForm
 
         Spec.Initialize()
         Psgr.Initialize()
-        ReDim m_sig(15), m_sigOrigin(6), mbLimit(2), mbLimitNum(9), _mbBeacon(5), blockFrames(23)
+        ReDim m_sig(SIGCNT - 1), m_sigOrigin(6), mbLimit(2), mbLimitNum(9), _mbBeacon(5), blockFrames(BLOCKS - 1)
         ReDim poleMesh(3), roofMesh(1), centerRoofMesh(1), platformMesh(1), centerPlatformMesh(1), crackMesh(1)
         For i As Integer = 0 To 3
             ReDim poleMesh(i)(0)

@@ -328,9 +328,9 @@ Public Class CPanel
                                         cur.SetRadius(Value)
                                     Case "initialangle"
                                         ' Degrees to radians, e.g. 90 gives about 1.5708.
-                                        cur.InitialAngle = CDbl(Value) * 0.01745329238474369
+                                        cur.InitialAngle = CDbl(Value) * McD3dLib.DEG2RAD
                                     Case "lastangle"
-                                        cur.LastAngle = CDbl(Value) * 0.01745329238474369
+                                        cur.LastAngle = CDbl(Value) * McD3dLib.DEG2RAD
                                     Case "minimum"
                                         cur.Min = Value
                                     Case "maximum"
