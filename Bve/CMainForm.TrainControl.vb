@@ -291,8 +291,8 @@ Partial Public Class CMainForm
                 PrsBc(0) = _
                             Math.Max(PrsBc(0) - (PrsBc(0) - PrsMaxEc _
                 + 0.1F) * Spec.PrsMoveDown * 1.25F / _envi.Fps, PrsMaxEc)
-                ' The release sound plays once per release, and 270 clears the latch when BC sits
-                ' at its target.
+                ' The release sound plays once per release, and the Else below clears the latch when
+                ' BC sits at its target.
                 If Not blnAirSnd Then
                     blnAirSnd = True
                     If PrsMaxEc < Spec.PrsOrd * 0.8F Then
@@ -434,7 +434,7 @@ Partial Public Class CMainForm
                             PrsBfDrn = _compressor.Mr
                             ' This is each group's share of the main reservoir draw: group 0 takes
                             ' (1−MRate)/24 and group 1 takes MRate/24, e.g. MRate 0.5 gives 1/48
-                            ' each. Dividing the Mr drop by it at 381 returns PrsIncreFlow as the
+                            ' each. Dividing the Mr drop by it below returns PrsIncreFlow as the
                             ' BC rise.
                             DrainFlow = (1 - i - Spec.MRate * Math.Sign(0.5 - i)) / 24
 
@@ -558,7 +558,7 @@ Partial Public Class CMainForm
             If Math.Abs(Vsf(i)) <= AdhesionMax And Not blnSlip(i) Then
                 Dirc_VS(i) = 0
                 ' 3.6 matches the units of Velocity, since distance per frame is
-                ' Velocity/(3.6·Fps) at 535. The result is halved because there are two groups.
+                ' Velocity/(3.6·Fps) in AddDistance. The result is halved because there are two groups.
                 VsMax = VsMax + 3.6F * Vsf(i) / (Spec.Weight * (ManWRate + 0.15F) * 2)
             Else
                 Dirc_VS(i) = Math.Sign(idlVelocity)
@@ -626,7 +626,7 @@ Partial Public Class CMainForm
         While PrcTrainPoint(iPrcTrainPoint + 1).lng <> -1
             ' The point list ends with lng = −1. Points already passed are skipped, then position
             ' is interpolated linearly, e.g. times 100 and 200 with Dst 0 and 1000 give 500 at
-            ' SimTime 150. After the last point, the last Dst holds (557).
+            ' SimTime 150. After the last point, the last Dst holds.
             If PrcTrainPoint(iPrcTrainPoint + 1).lng <= _envi.SimTime Then
                 iPrcTrainPoint += 1
             Else
