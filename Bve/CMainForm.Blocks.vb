@@ -674,7 +674,7 @@ Partial Public Class CMainForm
         If _mascon.ComPower <= 0 Then Exit Sub
         If _mascon.ComReverser = 0 Then Exit Sub
         ' Engagement needs at least 15 in the direction the reverser selects. The held value is
-        ' truncated to an integer.
+        ' rounded to an integer.
         If _vehicleState.Velocity * _mascon.ComReverser < 15.0F Then Exit Sub
         If Not Spec.ConstantDvc Then Exit Sub
         blnConstant = True
